@@ -11,6 +11,6 @@ Module Module1
         Public AFecha As Double
         Public PagosDP As Double
     End Structure
-    Public sConexion As String = "uid=<user>;pwd=<password>;database=rd083bd02;language=Español;network=DBMSSOCN;address=db.example,8058;"
+    Public sConexion As String = "uid=<user>;pwd=<password>;database=rd083bd02;language=Español;address=db.example,8058;"
 
 End Module

@@ -1,5 +1,5 @@
 Public Class clsTablaQUERYSINFIRMAR
-    Private lcl_ConnectionString As String = "uid=USUARIO;pwd=CONTRASEÑA;database=BASEDATOS;language=Español;network=DBMSSOCN;address=servidor.example,8058;"
+    Private lcl_ConnectionString As String = "uid=USUARIO;pwd=CONTRASEÑA;database=BASEDATOS;language=Español;address=servidor.example,8058;"
     ''' <summary>
     ''' Guardar and Eliminar write to this table name, while RecargaDatosTabla reads from MAEEDO.
     ''' </summary>

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System
 Imports System.Data
-Imports System.Data.OleDb
+Imports Cierre_Diario_Caja.OleDb
 Imports System.Data.SqlClient
 
 Imports Microsoft.VisualBasic.ControlChars
