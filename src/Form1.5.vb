@@ -213,6 +213,7 @@ Partial Public Class Form1
             For Each aRow As DataRow In aRows
                 If aRow("NUDP") <> foolishdp Or nCambioRecibido <> aRow("VADP") Then
                     foolishdp = aRow("NUDP")
+                    nCambioRecibido = aRow("VADP")
                     oNCDia.Recibido += aRow("VADP")
                 End If
                 If aRow("FEEMDP") > aRow("FEEMDO") Then
@@ -244,6 +245,7 @@ Partial Public Class Form1
             For Each aRow As DataRow In aRows
                 If aRow("NUDP") <> foolishdp Or nCambioRecibido <> aRow("VADP") Then
                     foolishdp = aRow("NUDP")
+                    nCambioRecibido = aRow("VADP")
                     ' Every EFC amount is negated, so a row with VADP 300 adds -300 to Recibido.
                     ' The same applies to the applied amounts and to change.
                     oEfectivoMes.Recibido += (aRow("VADP") * -1)
@@ -339,6 +341,7 @@ Partial Public Class Form1
             oDepositoDiaMes.Vuelto += oDepositoDia.Vuelto
             oDepositoDiaMes.AFecha += oDepositoDia.AFecha
             oDepositoDiaMes.Anticipo += oDepositoDia.Anticipo
+            oDepositoDiaMes.PagosDP += oDepositoDia.PagosDP
 
             ' Rows.Count read before Add is the index the new row receives, as long as the grid
             ' shows no placeholder row for user entry.

@@ -254,10 +254,9 @@ Partial Public Class Form1
             FilaTotalNCV = New _Totales
             CtaCte = 0
             For Each fila In FilasDatos
-                ' Abonado is reset to 0 and is not updated inside this loop. Every row with a
-                ' nonzero VADP therefore adds to Recibido.
                 If fila.Item("NUDP") <> NroDocto Or Abonado <> fila.Item("VADP") Then
                     NroDocto = fila.Item("NUDP")
+                    Abonado = fila.Item("VADP")
                     FilaTotalNCV.Recibido += fila.Item("VADP")
                 End If
                 If fila.Item("FEEMDP") > fila.Item("FEEMDO") Then
@@ -288,6 +287,7 @@ Partial Public Class Form1
             For Each fila In FilasDatos
                 If fila.Item("NUDP") <> NroDocto Or Abonado <> fila.Item("VADP") Then
                     NroDocto = fila.Item("NUDP")
+                    Abonado = fila.Item("VADP")
                     ' EFC amounts are negated, so this type shows as negative in every column.
                     FilaTotalEFC.Recibido += fila.Item("VADP") * (-1)
                 End If

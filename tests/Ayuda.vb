@@ -52,6 +52,27 @@ Public Module Ayuda
         Return oGrilla.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)).ToArray()).ToList()
     End Function
 
+    ' Starts the main window as the program does: Form1's Load shows LoginForm1, where an
+    ' authorised user types the password and presses OK. The numbers are formatted invariantly.
+    Public Function AbrirPrograma() As Form1
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+        Ejecutar("INSERT INTO TABFU (KOFU, NOKOFU, PWFU) VALUES ('JPG', 'JUAN PEREZ', '" & Clave("12345") & "')",
+                 "INSERT INTO MAEUS (KOUS, KOOP) VALUES ('JPG', 'IV000110')")
+        Dim oPrograma As New Form1
+        Using oReloj As New Timer With {.Interval = 50}
+            AddHandler oReloj.Tick, Sub()
+                                        Dim oLogin As LoginForm1 = Application.OpenForms.OfType(Of LoginForm1).FirstOrDefault()
+                                        If oLogin Is Nothing OrElse Not oLogin.Visible Then Exit Sub
+                                        oReloj.Stop()
+                                        oLogin.PasswordTextBox.Text = "12345"
+                                        Pulsar(oLogin.OK)
+                                    End Sub
+            oReloj.Start()
+            oPrograma.Show()
+        End Using
+        Return oPrograma
+    End Function
+
     ' A password as LoginForm1 stores it in TABFU.PWFU.
     Public Function Clave(ByVal sClave As String) As String
         Return CStr(GetType(LoginForm1).GetMethod("StringPassword", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New LoginForm1, {sClave}))
