@@ -64,6 +64,8 @@ Public Module Ayuda
                                         Dim oLogin As LoginForm1 = Application.OpenForms.OfType(Of LoginForm1).FirstOrDefault()
                                         If oLogin Is Nothing OrElse Not oLogin.Visible Then Exit Sub
                                         oReloj.Stop()
+                                        ' The default instance may come back with the last password typed.
+                                        oLogin.PasswordTextBox.Text = ""
                                         oLogin.PasswordTextBox.Text = "12345"
                                         Pulsar(oLogin.OK)
                                     End Sub

@@ -1,0 +1,93 @@
+' Jobs 4, 5 and 9: the cash reconciliation per branch and payment type, and its export.
+Public Class CuadreTests
+    Implements IDisposable
+
+    Private ReadOnly oPrograma As Form1
+
+    ' Columns: branch, type, received, assigned on the day, to the current account, advances,
+    ' change, cheques due later, payments to payments (Pagos a DP).
+    Public Sub New()
+        Limpiar()
+        Ejecutar("INSERT INTO TABSU (KOSU, NOKOSU) VALUES ('01', 'CASA'), ('02', 'NORTE')",
+                 "INSERT INTO MAEEDO (IDMAEEDO, TIDO, NUDO, SUDO, FEEMDO) VALUES (1, 'FCV', '1', '01', '2026-03-10'), " &
+                 "(2, 'FCV', '2', '01', '2026-03-05'), (3, 'NCV', '3', '01', '2026-03-10')",
+                 "INSERT INTO MAEDPCE (IDMAEDPCE, TIDP, NUDP, FEEMDP, FEVEDP, SUREDP, VADP) VALUES " &
+                 "(1, 'CHV', 'C1', '2026-03-10', '2026-04-10', '01', 1000), (2, 'EFV', 'E1', '2026-03-10', '2026-03-10', '01', 5000), " &
+                 "(3, 'TJV', 'T1', '2026-03-10', '2026-03-10', '01', 500), (4, 'ncv', 'N1', '2026-03-10', '2026-03-10', '01', 800), " &
+                 "(5, 'EFC', 'F1', '2026-03-10', '2026-03-10', '01', 1000), (6, 'ATB', 'A1', '2026-03-10', '2026-03-10', '01', 900), " &
+                 "(7, 'DEP', 'D1', '2026-03-10', '2026-03-10', '01', 700), (8, 'EFV', 'E2', '2026-03-10', '2026-03-10', '02', 3000), " &
+                 "(9, 'EFV', 'E3', '2026-03-02', '2026-03-02', '01', 200), (10, 'EFV', 'E0', '2026-02-27', '2026-02-27', '01', 999)",
+                 "INSERT INTO MAEDPCD (IDMAEDPCE, VAASDP, TIDOPA, IDRST, ARCHIRST) VALUES " &
+                 "(1, 600, 'FCV', 1, 'MAEEDO'), (1, 400, 'FCV', 2, 'MAEEDO'), (2, 4950, 'FCV', 1, 'MAEEDO'), " &
+                 "(3, 700, 'FCV', 1, 'MAEEDO'), (4, 500, 'FCV', 1, 'MAEEDO'), (4, 300, 'FCV', 2, 'MAEEDO'), " &
+                 "(5, 600, 'NCV', 3, 'MAEEDO'), (6, 900, 'CHV', 1, 'MAEDPCE'), (7, 700, 'CHV', 1, 'MAEDPCE'), " &
+                 "(9, 200, 'FCV', 2, 'MAEEDO')")
+        Cierre_Diario_Caja.My.MySettings.Default.Sucursales = "CASA,NORTE"
+        oPrograma = AbrirPrograma()
+        oPrograma.DateTimePicker1.Value = New Date(2026, 3, 10)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oPrograma.Dispose()
+    End Sub
+
+    ' The rows that both views share: NORTE holds only the cash advance E2, shown in full.
+    Private Shared Sub Comunes(ByVal aFilas As List(Of String()))
+        Assert.Equal(24, aFilas.Count)
+        ' C1 settles two documents: its 1000 counts once; it is due after the day.
+        Assert.Equal({"CASA", "CHV", "1000", "600", "400", "0", "0", "1000", "0"}, aFilas(0))
+        ' T1 assigns more than it received: received is raised to the assigned 700.
+        Assert.Equal({"", "TJV", "700", "700", "0", "0", "0", "0", "0"}, aFilas(2))
+        ' N1 settles two documents: its 800 counts once, and nothing is left as an advance.
+        Assert.Equal({"", "ncv", "800", "500", "300", "0", "0", "0", "0"}, aFilas(3))
+        ' F1 pays out 1000 against a credit note of 600: the day's assignment becomes -1000.
+        Assert.Equal({"", "EFC", "-1000", "-1000", "0", "0", "0", "0", "0"}, aFilas(4))
+        ' A1 and D1 settle a payment, a paid document without FEEMDO: Pagos a DP.
+        Assert.Equal({"", "ATB", "900", "0", "0", "0", "0", "0", "900"}, aFilas(5))
+        Assert.Equal({"", "DEP", "700", "0", "0", "0", "0", "0", "700"}, aFilas(6))
+        Assert.Equal({"NORTE", "CHV", "0", "0", "0", "0", "0", "0", "0"}, aFilas(8))
+        Assert.Equal({"", "EFV", "3000", "0", "0", "3000", "0", "0", "0"}, aFilas(9))
+        Assert.Equal({"TOTALES", "", "3000", "0", "0", "3000", "0", "0", "0"}, aFilas(15))
+        Assert.Equal({"TOTAL GENERAL", "CHV", "1000", "600", "400", "0", "0", "1000", "0"}, aFilas(16))
+        Assert.Equal({"", "DEP", "700", "0", "0", "0", "0", "0", "700"}, aFilas(22))
+    End Sub
+
+    <Fact>
+    Public Sub CuadreDiaPorTipoYSucursal()
+        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnCuadreDia)))
+        Assert.Equal("Cuadre del Dia:", oPrograma.Label2.Text)
+        Dim aFilas = Filas(oPrograma.DataGridView2)
+        Comunes(aFilas)
+        ' E1 leaves 50 unassigned, an advance under 100 shown as 0; E3 and E0 are of other days.
+        Assert.Equal({"", "EFV", "5000", "4950", "0", "0", "0", "0", "0"}, aFilas(1))
+        Assert.Equal({"TOTALES", "", "8100", "5750", "700", "0", "0", "1000", "1600"}, aFilas(7))
+        Assert.Equal({"", "EFV", "8000", "4950", "0", "3000", "0", "0", "0"}, aFilas(17))
+        Assert.Equal({"TOTALES", "", "11100", "5750", "700", "3000", "0", "1000", "1600"}, aFilas(23))
+    End Sub
+
+    <Fact>
+    Public Sub CuadreMesDesdeElPrimeroAlDia()
+        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnCuadreMes)))
+        Assert.Equal("Cuadre del Mes:", oPrograma.Label2.Text)
+        Dim aFilas = Filas(oPrograma.DataGridView2)
+        Comunes(aFilas)
+        ' E3, on the 2nd, joins E1; E0, of the month before, is left out.
+        Assert.Equal({"", "EFV", "5200", "5150", "0", "0", "0", "0", "0"}, aFilas(1))
+        Assert.Equal({"TOTALES", "", "8300", "5950", "700", "0", "0", "1000", "1600"}, aFilas(7))
+        Assert.Equal({"TOTALES", "", "11300", "5950", "700", "3000", "0", "1000", "1600"}, aFilas(23))
+    End Sub
+
+    <Fact>
+    Public Sub ExportarCuadreEscribeLaHoja()
+        Pulsar(oPrograma.BtnCuadreDia)
+        Dim sHoja As String = IO.Path.Combine(IO.Path.GetTempPath(), "CUADRE DE CAJAS.tsv")
+        IO.File.Delete(sHoja)
+        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnExportar)))
+        Dim aLineas() As String = IO.File.ReadAllLines(sHoja)
+        Assert.Equal("CUADRE DEL DIA 03/10/2026", aLineas(0).Split(vbTab(0))(0))
+        Assert.Equal(String.Join(vbTab, {"SUCURSAL", "TIPO PAGO", "VALOR PAGO", "ASIG. DIA", "ASIG. CTACTE", "ANTICIPOS", "VUELTOS", "CHEQUES A FECHA", "PAGOS A DP"}), aLineas(2))
+        Assert.Equal(String.Join(vbTab, {"CASA", "CHV", "1000", "600", "400", "0", "0", "1000", "0"}), aLineas(3))
+        Assert.Equal(String.Join(vbTab, {"TOTALES", "", "11100", "5750", "700", "3000", "0", "1000", "1600"}), aLineas(26))
+    End Sub
+
+End Class
