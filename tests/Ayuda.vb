@@ -81,3 +81,15 @@ Public Module Ayuda
     End Function
 
 End Module
+
+' A test class that drives the main window, opened by its constructor through AbrirPrograma
+' and closed after each test.
+Public MustInherit Class ConPrograma
+    Implements IDisposable
+
+    Protected oPrograma As Form1
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oPrograma.Dispose()
+    End Sub
+End Class

@@ -1,8 +1,6 @@
 ' Jobs 4, 5 and 9: the cash reconciliation per branch and payment type, and its export.
 Public Class CuadreTests
-    Implements IDisposable
-
-    Private ReadOnly oPrograma As Form1
+    Inherits ConPrograma
 
     ' Columns: branch, type, received, assigned on the day, to the current account, advances,
     ' change, cheques due later, payments to payments (Pagos a DP).
@@ -25,10 +23,6 @@ Public Class CuadreTests
         Cierre_Diario_Caja.My.MySettings.Default.Sucursales = "CASA,NORTE"
         oPrograma = AbrirPrograma()
         oPrograma.DateTimePicker1.Value = New Date(2026, 3, 10)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        oPrograma.Dispose()
     End Sub
 
     ' The rows that both views share: NORTE holds only the cash advance E2, shown in full.

@@ -1,16 +1,10 @@
 ' Jobs 6 and 7: the documents without electronic signature and those saved as non-electronic.
 Public Class DocumentosTests
-    Implements IDisposable
-
-    Private ReadOnly oPrograma As Form1
+    Inherits ConPrograma
 
     Public Sub New()
         Limpiar()
         oPrograma = AbrirPrograma()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        oPrograma.Dispose()
     End Sub
 
     Private Sub Documentos()

@@ -1,8 +1,6 @@
 ' Jobs 2, 3 and 8: Ventas Dia and Ventas Mes per branch and in the totals block, and their export.
 Public Class VentasTests
-    Implements IDisposable
-
-    Private ReadOnly oPrograma As Form1
+    Inherits ConPrograma
 
     Public Sub New()
         Limpiar()
@@ -16,10 +14,6 @@ Public Class VentasTests
         Cierre_Diario_Caja.My.MySettings.Default.Sucursales = "NORTE,CASA"
         oPrograma = AbrirPrograma()
         oPrograma.DateTimePicker1.Value = New Date(2026, 3, 10)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        oPrograma.Dispose()
     End Sub
 
     <Fact>
