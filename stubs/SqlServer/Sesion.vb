@@ -234,7 +234,8 @@ Public Class Sesion
             End If
         End Try
         If bRpc Then oEscritor.Byte1(&H79).Entero(0)
-        Return Fin(oEscritor, iFin, iEstado, &HC1, lFilas)
+        ' The row count of INSERT, UPDATE or DELETE goes with a command other than SELECT (0xC1).
+        Return Fin(oEscritor, iFin, iEstado, If(iEstado = DONE_CUENTA, 0, &HC1), lFilas)
     End Function
 
     Private Shared Function Fin(ByVal oEscritor As Escritor, ByVal iToken As Byte, ByVal iEstado As Short, ByVal iComando As Short, ByVal lFilas As Long) As Escritor
