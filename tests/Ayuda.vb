@@ -24,10 +24,11 @@ Public Module Ayuda
                  "DELETE FROM FMAEDTE", "DELETE FROM MAEDPCE", "DELETE FROM MAEDPCD")
     End Sub
 
-    ' A click, as the user makes it: the button raises Click with its handlers.
-    Public Sub Pulsar(ByVal oBoton As Button)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oBoton, {EventArgs.Empty})
-    End Sub
+    ' A click, as the user makes it: the button raises Click with its handlers. Returns the texts
+    ' of the message boxes shown meanwhile.
+    Public Function Pulsar(ByVal oBoton As Button) As List(Of String)
+        Return Mensajes(Sub() GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oBoton, {EventArgs.Empty}))
+    End Function
 
     ' Runs the action and returns the texts of the message boxes it showed, each closed at once.
     Public Function Mensajes(ByVal oAccion As Action) As List(Of String)
@@ -70,7 +71,7 @@ Public Module Ayuda
                                         Pulsar(oLogin.OK)
                                     End Sub
             oReloj.Start()
-            oPrograma.Show()
+            Assert.Empty(Mensajes(Sub() oPrograma.Show()))
         End Using
         Return oPrograma
     End Function

@@ -48,7 +48,7 @@ Public Class CuadreTests
 
     <Fact>
     Public Sub CuadreDiaPorTipoYSucursal()
-        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnCuadreDia)))
+        Assert.Empty(Pulsar(oPrograma.BtnCuadreDia))
         Assert.Equal("Cuadre del Dia:", oPrograma.Label2.Text)
         Dim aFilas = Filas(oPrograma.DataGridView2)
         Comunes(aFilas)
@@ -61,7 +61,7 @@ Public Class CuadreTests
 
     <Fact>
     Public Sub CuadreMesDesdeElPrimeroAlDia()
-        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnCuadreMes)))
+        Assert.Empty(Pulsar(oPrograma.BtnCuadreMes))
         Assert.Equal("Cuadre del Mes:", oPrograma.Label2.Text)
         Dim aFilas = Filas(oPrograma.DataGridView2)
         Comunes(aFilas)
@@ -76,7 +76,7 @@ Public Class CuadreTests
         Pulsar(oPrograma.BtnCuadreDia)
         Dim sHoja As String = IO.Path.Combine(IO.Path.GetTempPath(), "CUADRE DE CAJAS.tsv")
         IO.File.Delete(sHoja)
-        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnExportar)))
+        Assert.Empty(Pulsar(oPrograma.BtnExportar))
         Dim aLineas() As String = IO.File.ReadAllLines(sHoja)
         Assert.Equal("CUADRE DEL DIA 03/10/2026", aLineas(0).Split(vbTab(0))(0))
         Assert.Equal(String.Join(vbTab, {"SUCURSAL", "TIPO PAGO", "VALOR PAGO", "ASIG. DIA", "ASIG. CTACTE", "ANTICIPOS", "VUELTOS", "CHEQUES A FECHA", "PAGOS A DP"}), aLineas(2))

@@ -17,7 +17,7 @@ Public Class DocumentosTests
     <Fact>
     Public Sub SinFirmarListaLosDocumentosSinFmaedte()
         Documentos()
-        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnDocSinFirmar)))
+        Assert.Empty(Pulsar(oPrograma.BtnDocSinFirmar))
         Assert.True(oPrograma.DataGridView3.Visible)
         Assert.False(oPrograma.DataGridView2.Visible)
         Assert.Equal({({"02", "BLV", "0000000002", "09-03-2026", "Sin XML"})}, Filas(oPrograma.DataGridView3))
@@ -26,7 +26,7 @@ Public Class DocumentosTests
     <Fact>
     Public Sub NoElectronicosListaLosGuardadosConTidoelecCero()
         Documentos()
-        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnDocNoElectronicos)))
+        Assert.Empty(Pulsar(oPrograma.BtnDocNoElectronicos))
         Assert.True(oPrograma.DataGridView3.Visible)
         Assert.Equal({({"01", "NCV", "0000000003", "08-03-2026", "Guardado como no electronico"})}, Filas(oPrograma.DataGridView3))
     End Sub

@@ -18,7 +18,7 @@ Public Class VentasTests
 
     <Fact>
     Public Sub VentasDiaPorSucursalYTotales()
-        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnConsultar)))
+        Assert.Empty(Pulsar(oPrograma.BtnConsultar))
         Assert.Equal("Ventas del Dia:", oPrograma.Label2.Text)
         Dim aFilas = Filas(oPrograma.DataGridView1)
         Assert.Equal(15, aFilas.Count)
@@ -39,7 +39,7 @@ Public Class VentasTests
 
     <Fact>
     Public Sub VentasMesDesdeElPrimeroAlDia()
-        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnMes)))
+        Assert.Empty(Pulsar(oPrograma.BtnMes))
         Assert.Equal("Ventas del Mes:", oPrograma.Label2.Text)
         Dim aFilas = Filas(oPrograma.DataGridView1)
         Assert.Equal({"CASA", "FACTURAS", "3", "700", "133", "833"}, aFilas(5))
@@ -53,7 +53,7 @@ Public Class VentasTests
         Pulsar(oPrograma.BtnConsultar)
         Dim sHoja As String = IO.Path.Combine(IO.Path.GetTempPath(), "Ventas Dia.tsv")
         IO.File.Delete(sHoja)
-        Assert.Empty(Mensajes(Sub() Pulsar(oPrograma.BtnExportar)))
+        Assert.Empty(Pulsar(oPrograma.BtnExportar))
         Dim aLineas() As String = IO.File.ReadAllLines(sHoja)
         Assert.Equal("VENTAS DEL DIA 03/10/2026", aLineas(0).Split(vbTab(0))(0))
         Assert.Equal("SUCURSAL" & vbTab & "TIPO DOCUMENTO" & vbTab & "CANT. DOC." & vbTab & "MONTO NETO" & vbTab & "MONTO IVA" & vbTab & "MONTO TOTAL", aLineas(2))
