@@ -81,7 +81,8 @@ Public Class Lector
         Return Encoding.Unicode.GetString(Bytes(iCaracteres * 2))
     End Function
 
-    ' An RPC parameter's TYPE_INFO and value (MS-TDS 2.2.5.4); Nothing for NULL.
+    ' An RPC parameter's TYPE_INFO and value (MS-TDS 2.2.5.4), of the nullable types that
+    ' SqlClient sends; Nothing for NULL.
     Public Function Valor() As Object
         Dim iTipo As Integer = Byte1()
         Select Case iTipo
@@ -90,10 +91,6 @@ Public Class Lector
                 Dim iLargo As Integer = Byte1()
                 If iLargo = 0 Then Return Nothing
                 Return Fijo(iTipo, Bytes(iLargo))
-            Case &H30, &H32 : Return Fijo(iTipo, Bytes(1))
-            Case &H34 : Return Fijo(iTipo, Bytes(2))
-            Case &H38 : Return Fijo(iTipo, Bytes(4))
-            Case &H3E, &H3D, &H7F : Return Fijo(iTipo, Bytes(8))
             Case &H6A, &H6C
                 Byte1()
                 Byte1()
@@ -137,14 +134,14 @@ Public Class Lector
 
     Private Shared Function Fijo(ByVal iTipo As Integer, ByVal aValor() As Byte) As Object
         Select Case aValor.Length
-            Case 1 : Return If(iTipo = &H68 OrElse iTipo = &H32, CObj(aValor(0) <> 0), CObj(CShort(aValor(0))))
+            Case 1 : Return If(iTipo = &H68, CObj(aValor(0) <> 0), CObj(CShort(aValor(0))))
             Case 2 : Return BitConverter.ToInt16(aValor, 0)
             Case 4
                 If iTipo = &H6D Then Return BitConverter.ToSingle(aValor, 0)
                 Return BitConverter.ToInt32(aValor, 0)
         End Select
-        If iTipo = &H6D OrElse iTipo = &H3E Then Return BitConverter.ToDouble(aValor, 0)
-        If iTipo = &H6F OrElse iTipo = &H3D Then
+        If iTipo = &H6D Then Return BitConverter.ToDouble(aValor, 0)
+        If iTipo = &H6F Then
             Return New Date(1900, 1, 1).AddDays(BitConverter.ToInt32(aValor, 0)).AddMilliseconds(BitConverter.ToUInt32(aValor, 4) / 0.3)
         End If
         Return BitConverter.ToInt64(aValor, 0)

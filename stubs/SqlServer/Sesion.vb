@@ -190,9 +190,7 @@ Public Class Sesion
             End If
             iOrden += 1
         Loop
-        If sProcedimiento <> "#10" AndAlso sProcedimiento.ToLowerInvariant() <> "sp_executesql" Then
-            sSql = "SELECT 'procedure " & sProcedimiento.Replace("'", "''") & " is not served'::int"
-        End If
+        If sProcedimiento <> "#10" AndAlso sProcedimiento.ToLowerInvariant() <> "sp_executesql" Then sSql = Nothing
         Return Ejecutar(sSql, oParametros, True)
     End Function
 
@@ -204,6 +202,7 @@ Public Class Sesion
         Dim iEstado As Short = 0
         Dim lFilas As Long = 0
         Try
+            If sSql Is Nothing Then Throw New InvalidOperationException("Only sp_executesql is served.")
             Using oComando As New NpgsqlCommand(TSql.Traducir(sSql), oPg)
                 oComando.Parameters.AddRange(oParametros.ToArray())
                 Using oLector As NpgsqlDataReader = oComando.ExecuteReader()
