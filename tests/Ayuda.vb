@@ -76,6 +76,15 @@ Public Module Ayuda
         Return oPrograma
     End Function
 
+    ' Presses Exportar and returns the lines of the sheet that the Excel stand-in wrote,
+    ' <temp>/<sHoja>.tsv.
+    Public Function Exportado(ByVal oPrograma As Form1, ByVal sHoja As String) As String()
+        Dim sRuta As String = IO.Path.Combine(IO.Path.GetTempPath(), sHoja & ".tsv")
+        IO.File.Delete(sRuta)
+        Assert.Empty(Pulsar(oPrograma.BtnExportar))
+        Return IO.File.ReadAllLines(sRuta)
+    End Function
+
     ' A password as LoginForm1 stores it in TABFU.PWFU.
     Public Function Clave(ByVal sClave As String) As String
         Return CStr(GetType(LoginForm1).GetMethod("StringPassword", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New LoginForm1, {sClave}))

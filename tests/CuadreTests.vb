@@ -74,10 +74,7 @@ Public Class CuadreTests
     <Fact>
     Public Sub ExportarCuadreEscribeLaHoja()
         Pulsar(oPrograma.BtnCuadreDia)
-        Dim sHoja As String = IO.Path.Combine(IO.Path.GetTempPath(), "CUADRE DE CAJAS.tsv")
-        IO.File.Delete(sHoja)
-        Assert.Empty(Pulsar(oPrograma.BtnExportar))
-        Dim aLineas() As String = IO.File.ReadAllLines(sHoja)
+        Dim aLineas() As String = Exportado(oPrograma, "CUADRE DE CAJAS")
         Assert.Equal("CUADRE DEL DIA 03/10/2026", aLineas(0).Split(vbTab(0))(0))
         Assert.Equal(String.Join(vbTab, {"SUCURSAL", "TIPO PAGO", "VALOR PAGO", "ASIG. DIA", "ASIG. CTACTE", "ANTICIPOS", "VUELTOS", "CHEQUES A FECHA", "PAGOS A DP"}), aLineas(2))
         Assert.Equal(String.Join(vbTab, {"CASA", "CHV", "1000", "600", "400", "0", "0", "1000", "0"}), aLineas(3))

@@ -51,10 +51,7 @@ Public Class VentasTests
     <Fact>
     Public Sub ExportarVentasEscribeLaHoja()
         Pulsar(oPrograma.BtnConsultar)
-        Dim sHoja As String = IO.Path.Combine(IO.Path.GetTempPath(), "Ventas Dia.tsv")
-        IO.File.Delete(sHoja)
-        Assert.Empty(Pulsar(oPrograma.BtnExportar))
-        Dim aLineas() As String = IO.File.ReadAllLines(sHoja)
+        Dim aLineas() As String = Exportado(oPrograma, "Ventas Dia")
         Assert.Equal("VENTAS DEL DIA 03/10/2026", aLineas(0).Split(vbTab(0))(0))
         Assert.Equal("SUCURSAL" & vbTab & "TIPO DOCUMENTO" & vbTab & "CANT. DOC." & vbTab & "MONTO NETO" & vbTab & "MONTO IVA" & vbTab & "MONTO TOTAL", aLineas(2))
         Assert.Equal("CASA" & vbTab & "FACTURAS" & vbTab & "2" & vbTab & "300" & vbTab & "57" & vbTab & "357", aLineas(8))
