@@ -99,6 +99,7 @@ Partial Public Class Form1
                 Dim estilo As New DataGridViewCellStyle
                 estilo.Font = New Font("Microsoft Sans Serif", 8.25F, FontStyle.Regular)
                 Dim style As DataGridViewCellStyle = estilo
+                estilo.Font.Dispose()
                 DataGridView1.Rows(Tifila).Cells(0).Style.BackColor = Color.LightBlue
                 For Columna As Integer = 1 To 5
                     DataGridView1.Rows(Tifila + 4).Cells(Columna).Style.BackColor = Color.Blue

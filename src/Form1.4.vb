@@ -56,7 +56,7 @@ Partial Public Class Form1
             Hoja.Range("A" & (fila.Index + 4)).Value = fila.Cells(0).Value
             ' Blank branch cells get no fill, so the sheet matches the merged look of the grid.
             If fila.Cells(0).Value <> "" Then
-                Hoja.Range("A" & (fila.Index + 4)).Interior.Color = fila.Cells(0).Style.BackColor
+                Hoja.Range("A" & (fila.Index + 4)).Interior.Color = ColorTranslator.ToOle(fila.Cells(0).Style.BackColor)
             End If
             Hoja.Range("B" & (fila.Index + 4)).Value = fila.Cells(1).Value
 
@@ -65,7 +65,7 @@ Partial Public Class Form1
             ' columns are converted too. Rows without a number keep only their branch and payment
             ' type text.
             If IsNumeric(fila.Cells("ValorPago").Value) Then
-                Hoja.Range("C" & (fila.Index + 4)).Value = CInt(fila.Cells("ValorPago").Value)
+                Hoja.Range("C" & (fila.Index + 4)).Value = CDbl(fila.Cells("ValorPago").Value)
                 Hoja.Range("D" & (fila.Index + 4)).Value = CDbl(fila.Cells("AsigDia").Value)
                 Hoja.Range("E" & (fila.Index + 4)).Value = CDbl(fila.Cells("AsigCtaCte").Value)
                 Hoja.Range("F" & (fila.Index + 4)).Value = CDbl(fila.Cells("Anticipos").Value)
@@ -74,8 +74,8 @@ Partial Public Class Form1
                 Hoja.Range("I" & (fila.Index + 4)).Value = CDbl(fila.Cells("PagosDP").Value)
 
                 If InStr(fila.Cells(0).Value, "TOTALES") > 0 Then
-                    Hoja.Range("A" & (fila.Index + 4) & ":I" & (fila.Index + 4)).Interior.Color = fila.Cells("ValorPago").Style.BackColor
-                    Hoja.Range("A" & (fila.Index + 4) & ":I" & (fila.Index + 4)).Font.Color = fila.Cells("ValorPago").Style.ForeColor
+                    Hoja.Range("A" & (fila.Index + 4) & ":I" & (fila.Index + 4)).Interior.Color = ColorTranslator.ToOle(fila.Cells("ValorPago").Style.BackColor)
+                    Hoja.Range("A" & (fila.Index + 4) & ":I" & (fila.Index + 4)).Font.Color = ColorTranslator.ToOle(fila.Cells("ValorPago").Style.ForeColor)
                 End If
             End If
         Next
@@ -145,7 +145,7 @@ Partial Public Class Form1
 
             worksheetA.Range("A" & (fila.Index + 4)).Value = fila.Cells("Sucursal").Value
             If fila.Cells("Sucursal").Value <> "" Then
-                worksheetA.Range("A" & (fila.Index + 4)).Interior.Color = fila.Cells("Sucursal").Style.BackColor
+                worksheetA.Range("A" & (fila.Index + 4)).Interior.Color = ColorTranslator.ToOle(fila.Cells("Sucursal").Style.BackColor)
             End If
             worksheetA.Range("B" & (fila.Index + 4)).Value = fila.Cells("TipoDocumento").Value
 
@@ -160,8 +160,8 @@ Partial Public Class Form1
                 ' Sales totals are matched on "TOTAL" in the document type. Only B:F are
                 ' recoloured, so the branch cell keeps its own colour.
                 If InStr(fila.Cells("TipoDocumento").Value, "TOTAL") > 0 Then
-                    worksheetA.Range("B" & (fila.Index + 4) & ":F" & (fila.Index + 4)).Interior.Color = fila.Cells("MontoNeto").Style.BackColor
-                    worksheetA.Range("B" & (fila.Index + 4) & ":F" & (fila.Index + 4)).Font.Color = fila.Cells("MontoNeto").Style.ForeColor
+                    worksheetA.Range("B" & (fila.Index + 4) & ":F" & (fila.Index + 4)).Interior.Color = ColorTranslator.ToOle(fila.Cells("MontoNeto").Style.BackColor)
+                    worksheetA.Range("B" & (fila.Index + 4) & ":F" & (fila.Index + 4)).Font.Color = ColorTranslator.ToOle(fila.Cells("MontoNeto").Style.ForeColor)
                 End If
             End If
         Next

@@ -56,6 +56,8 @@ Partial Public Class Form1
             oCajaMes.FechaInicial = DateTimePicker1.Value
             oCajaMes.FechaFinal = DateTimePicker1.Value
             oCajaMes.RecargaDatosTabla()
+            ' A first load that failed leaves no columns to select from.
+            If oCajaMes.Datos.Columns.Count = 0 Then Exit For
             'Totales Cheques
             Dim aRows() As DataRow = oCajaMes.Datos.Select("TIDP='CHV'")
             foolishdp = ""
@@ -182,9 +184,8 @@ Partial Public Class Form1
                 oTarjetaDia.Vuelto += aRow("VAVUDP")
 
             Next
-            ' Cards add the remainder to the summed ANTICIPO amounts instead of replacing them,
-            ' unlike the other types.
-            oTarjetaDia.Anticipo += (oTarjetaDia.Recibido - (oTarjetaDia.AbonadoCtaCte + oTarjetaDia.AbonadoDia + oTarjetaDia.Vuelto + oTarjetaDia.PagosDP))
+            ' The remainder already holds the ANTICIPO amounts, so it replaces their sum.
+            oTarjetaDia.Anticipo = (oTarjetaDia.Recibido - (oTarjetaDia.AbonadoCtaCte + oTarjetaDia.AbonadoDia + oTarjetaDia.Vuelto + oTarjetaDia.PagosDP))
             ' A negative advance means more was applied than received. Recibido is raised to the
             ' applied total and the advance is recomputed. Example: Recibido 500 and AbonadoDia
             ' 700 with nothing else give -200, then Recibido 700 and Anticipo 0. If Vuelto or
@@ -216,7 +217,9 @@ Partial Public Class Form1
                     nCambioRecibido = aRow("VADP")
                     oNCDia.Recibido += aRow("VADP")
                 End If
-                If aRow("FEEMDP") > aRow("FEEMDO") Then
+                If IsDBNull(aRow("FEEMDO")) Then
+                    oNCDia.PagosDP += aRow("VAASDP2")
+                ElseIf aRow("FEEMDP") > aRow("FEEMDO") Then
                     oNCDia.AbonadoCtaCte += aRow("VAASDP2")
                 Else
                     oNCDia.AbonadoDia += aRow("VAASDP2")
@@ -225,7 +228,7 @@ Partial Public Class Form1
             Next
             ' Change is taken out of the credit-note remainder here. The next line then shows it
             ' as zero.
-            oNCDia.Anticipo = oNCDia.Recibido - (oNCDia.AbonadoCtaCte + oNCDia.AbonadoDia + oNCDia.Vuelto)
+            oNCDia.Anticipo = oNCDia.Recibido - (oNCDia.AbonadoCtaCte + oNCDia.AbonadoDia + oNCDia.Vuelto + oNCDia.PagosDP)
             oNCDia.Vuelto = 0
             oNCDia.AFecha = 0
             oNCEfectivoMes.Recibido += oNCDia.Recibido
@@ -250,7 +253,9 @@ Partial Public Class Form1
                     ' The same applies to the applied amounts and to change.
                     oEfectivoMes.Recibido += (aRow("VADP") * -1)
                 End If
-                If aRow("FEEMDP") > aRow("FEEMDO") Then
+                If IsDBNull(aRow("FEEMDO")) Then
+                    oEfectivoMes.PagosDP += (aRow("VAASDP2") * -1)
+                ElseIf aRow("FEEMDP") > aRow("FEEMDO") Then
                     oEfectivoMes.AbonadoCtaCte += (aRow("VAASDP2") * -1)
                 Else
                     oEfectivoMes.AbonadoDia += (aRow("VAASDP2") * -1)
@@ -260,7 +265,7 @@ Partial Public Class Form1
             oEfectivoMes.Anticipo = (oEfectivoMes.Recibido - (oEfectivoMes.AbonadoCtaCte + oEfectivoMes.AbonadoDia + oEfectivoMes.Vuelto + oEfectivoMes.PagosDP))
             If oEfectivoMes.Anticipo <> 0 Then
                 If oEfectivoMes.Recibido < oEfectivoMes.AbonadoDia + oEfectivoMes.AbonadoCtaCte Then
-                    oEfectivoMes.AbonadoDia = (oEfectivoMes.Recibido + oEfectivoMes.AbonadoCtaCte)
+                    oEfectivoMes.AbonadoDia = (oEfectivoMes.Recibido - oEfectivoMes.AbonadoCtaCte)
                 End If
                 oEfectivoMes.Anticipo = (oEfectivoMes.Recibido - (oEfectivoMes.AbonadoCtaCte + oEfectivoMes.AbonadoDia + oEfectivoMes.Vuelto + oEfectivoMes.PagosDP))
             End If
@@ -270,6 +275,7 @@ Partial Public Class Form1
             oEfectivoMesSinCostoVenta.AbonadoDia += oEfectivoMes.AbonadoDia
             oEfectivoMesSinCostoVenta.Vuelto += oEfectivoMes.Vuelto
             oEfectivoMesSinCostoVenta.AFecha += oEfectivoMes.AFecha
+            oEfectivoMesSinCostoVenta.Anticipo += oEfectivoMes.Anticipo
             oEfectivoMesSinCostoVenta.PagosDP += oEfectivoMes.PagosDP
 
             'ATB
@@ -418,7 +424,7 @@ Partial Public Class Form1
                                     oChequeDia.Recibido + oEfectivoDia.Recibido + oTarjetaDia.Recibido + oNCDia.Recibido + oEfectivoMes.Recibido + oAtb.Recibido + oDepositoDia.Recibido, _
                                     oChequeDia.AbonadoDia + oEfectivoDia.AbonadoDia + oTarjetaDia.AbonadoDia + oNCDia.AbonadoDia + oEfectivoMes.AbonadoDia + oAtb.AbonadoDia + oDepositoDia.AbonadoDia, _
                                     oChequeDia.AbonadoCtaCte + oEfectivoDia.AbonadoCtaCte + oTarjetaDia.AbonadoCtaCte + oNCDia.AbonadoCtaCte + oEfectivoMes.AbonadoCtaCte + oAtb.AbonadoCtaCte + oDepositoDia.AbonadoCtaCte, _
-                                    oChequeDia.Anticipo + oEfectivoDia.Anticipo + oTarjetaDia.Anticipo + oAtb.Anticipo + oDepositoDia.Anticipo, _
+                                    oChequeDia.Anticipo + oEfectivoDia.Anticipo + oTarjetaDia.Anticipo + oNCDia.Anticipo + oEfectivoMes.Anticipo + oAtb.Anticipo + oDepositoDia.Anticipo, _
                                     oChequeDia.Vuelto + oEfectivoDia.Vuelto + oTarjetaDia.Vuelto + oNCDia.Vuelto + oEfectivoMes.Vuelto + oAtb.Vuelto + oDepositoDia.Vuelto, _
                                     oChequeDia.AFecha, _
                                     oChequeDia.PagosDP + oEfectivoDia.PagosDP + oTarjetaDia.PagosDP + oNCDia.PagosDP + oEfectivoMes.PagosDP + oAtb.PagosDP + oDepositoDia.PagosDP)

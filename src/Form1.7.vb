@@ -93,6 +93,8 @@ Partial Public Class Form1
             ' rows only.
             clsCaja.FechaFinal = DateTimePicker1.Value
             clsCaja.RecargaDatosTabla()
+            ' A first load that failed leaves no columns to select from.
+            If clsCaja.Datos.Columns.Count = 0 Then Exit For
             FilasDatos = clsCaja.Datos.Select("TIDP='CHV'")
             NroDocto = ""
             ' Per-type totals are recreated for each branch, while the FilaDV and totalesMes3 sums
@@ -224,9 +226,9 @@ Partial Public Class Form1
                 End If
                 FilaTotalCupon.Vuelto += fila.Item("VAVUDP")
             Next
-            ' For TJV the remainder is added on top of the ANTICIPO sum instead of replacing it.
-            ' For example, 200 from ANTICIPO rows and a remainder of 50 give 250.
-            FilaTotalCupon.Anticipo += FilaTotalCupon.Recibido - (FilaTotalCupon.AbonadoCtaCte + FilaTotalCupon.AbonadoDia + FilaTotalCupon.Vuelto + FilaTotalCupon.PagosDP)
+            ' The remainder already holds the ANTICIPO amounts, so it replaces their sum. For
+            ' example, 200 from ANTICIPO rows and 50 left of the other payments give 250.
+            FilaTotalCupon.Anticipo = FilaTotalCupon.Recibido - (FilaTotalCupon.AbonadoCtaCte + FilaTotalCupon.AbonadoDia + FilaTotalCupon.Vuelto + FilaTotalCupon.PagosDP)
             ' A negative TJV remainder first raises Recibido to at least the applied total, then
             ' is recomputed as a plain remainder. For example, 500 received with 400 same-day and
             ' 300 account sets Recibido to 700.
@@ -259,7 +261,9 @@ Partial Public Class Form1
                     Abonado = fila.Item("VADP")
                     FilaTotalNCV.Recibido += fila.Item("VADP")
                 End If
-                If fila.Item("FEEMDP") > fila.Item("FEEMDO") Then
+                If IsDBNull(fila.Item("FEEMDO")) Then
+                    FilaTotalNCV.PagosDP += fila.Item("VAASDP2")
+                ElseIf fila.Item("FEEMDP") > fila.Item("FEEMDO") Then
                     FilaTotalNCV.AbonadoCtaCte += fila.Item("VAASDP2")
                 Else
                     FilaTotalNCV.AbonadoDia += fila.Item("VAASDP2")
@@ -267,8 +271,8 @@ Partial Public Class Form1
                 FilaTotalNCV.Vuelto += fila.Item("VAVUDP")
             Next
             ' The remainder is taken with change included, and only then is Vuelto cleared. The
-            ' ncv row therefore shows no change, and its PagosDP always stays 0.
-            FilaTotalNCV.Anticipo = FilaTotalNCV.Recibido - (FilaTotalNCV.AbonadoCtaCte + FilaTotalNCV.AbonadoDia + FilaTotalNCV.Vuelto)
+            ' ncv row therefore shows no change.
+            FilaTotalNCV.Anticipo = FilaTotalNCV.Recibido - (FilaTotalNCV.AbonadoCtaCte + FilaTotalNCV.AbonadoDia + FilaTotalNCV.Vuelto + FilaTotalNCV.PagosDP)
             FilaTotalNCV.Vuelto = 0
             AFecha = 0.0
             FilaTotalNCV.AFecha = AFecha
@@ -278,6 +282,7 @@ Partial Public Class Form1
             FilaDV5.Vuelto += FilaTotalNCV.Vuelto
             FilaDV5.AFecha += FilaTotalNCV.AFecha
             FilaDV5.Anticipo += FilaTotalNCV.Anticipo
+            FilaDV5.PagosDP += FilaTotalNCV.PagosDP
 
             FilasDatos = clsCaja.Datos.Select("TIDP='EFC'")
             NroDocto = ""
@@ -291,19 +296,21 @@ Partial Public Class Form1
                     ' EFC amounts are negated, so this type shows as negative in every column.
                     FilaTotalEFC.Recibido += fila.Item("VADP") * (-1)
                 End If
-                If fila.Item("FEEMDP") > fila.Item("FEEMDO") Then
+                If IsDBNull(fila.Item("FEEMDO")) Then
+                    FilaTotalEFC.PagosDP += fila.Item("VAASDP2") * (-1)
+                ElseIf fila.Item("FEEMDP") > fila.Item("FEEMDO") Then
                     FilaTotalEFC.AbonadoCtaCte += fila.Item("VAASDP2") * (-1)
                 Else
                     FilaTotalEFC.AbonadoDia += fila.Item("VAASDP2") * (-1)
                 End If
                 FilaTotalEFC.Vuelto += fila.Item("VAVUDP") * (-1)
             Next
-            FilaTotalEFC.Anticipo = FilaTotalEFC.Recibido - (FilaTotalEFC.AbonadoCtaCte + FilaTotalEFC.AbonadoDia + FilaTotalEFC.Vuelto)
-            ' For EFC, a nonzero remainder with Recibido below the applied total rewrites
-            ' AbonadoDia from Recibido and AbonadoCtaCte, then recomputes the remainder.
+            FilaTotalEFC.Anticipo = FilaTotalEFC.Recibido - (FilaTotalEFC.AbonadoCtaCte + FilaTotalEFC.AbonadoDia + FilaTotalEFC.Vuelto + FilaTotalEFC.PagosDP)
+            ' For EFC, a nonzero remainder with Recibido below the applied total sets AbonadoDia
+            ' to what Recibido leaves after AbonadoCtaCte, then recomputes the remainder.
             If FilaTotalEFC.Anticipo <> 0 Then
                 If FilaTotalEFC.Recibido < (FilaTotalEFC.AbonadoDia + FilaTotalEFC.AbonadoCtaCte) Then
-                    FilaTotalEFC.AbonadoDia = FilaTotalEFC.Recibido + FilaTotalEFC.AbonadoCtaCte
+                    FilaTotalEFC.AbonadoDia = FilaTotalEFC.Recibido - FilaTotalEFC.AbonadoCtaCte
                 End If
                 FilaTotalEFC.Anticipo = FilaTotalEFC.Recibido - (FilaTotalEFC.AbonadoCtaCte + FilaTotalEFC.AbonadoDia + FilaTotalEFC.Vuelto + FilaTotalEFC.PagosDP)
             End If
@@ -314,6 +321,8 @@ Partial Public Class Form1
             FilaDV6.AbonadoDia += FilaTotalEFC.AbonadoDia
             FilaDV6.Vuelto += FilaTotalEFC.Vuelto
             FilaDV6.AFecha += FilaTotalEFC.AFecha
+            FilaDV6.Anticipo += FilaTotalEFC.Anticipo
+            FilaDV6.PagosDP += FilaTotalEFC.PagosDP
 
             FilasDatos = clsCaja.Datos.Select("TIDP='ATB'")
             NroDocto = ""
@@ -402,9 +411,8 @@ Partial Public Class Form1
             DataGridView2.Rows.Add("", "ATB", FilaTotalATB.Recibido, FilaTotalATB.AbonadoDia, FilaTotalATB.AbonadoCtaCte, FilaTotalATB.Anticipo, FilaTotalATB.Vuelto, FilaTotalATB.AFecha, FilaTotalATB.PagosDP)
             DataGridView2.Rows.Add("", "DEP", FilaTotalDEP.Recibido, FilaTotalDEP.AbonadoDia, FilaTotalDEP.AbonadoCtaCte, FilaTotalDEP.Anticipo, FilaTotalDEP.Vuelto, FilaTotalDEP.AFecha, FilaTotalDEP.PagosDP)
             NroFila = DataGridView2.Rows.Count
-            ' The branch Anticipo total leaves out ncv and EFC, and AFecha takes only CHV, the one
-            ' type given a nonzero value.
-            DataGridView2.Rows.Add("TOTALES", "", FilaTotalC.Recibido + FilaTotalD.Recibido + FilaTotalCupon.Recibido + FilaTotalNCV.Recibido + FilaTotalEFC.Recibido + FilaTotalATB.Recibido + FilaTotalDEP.Recibido, FilaTotalC.AbonadoDia + FilaTotalD.AbonadoDia + FilaTotalCupon.AbonadoDia + FilaTotalNCV.AbonadoDia + FilaTotalEFC.AbonadoDia + FilaTotalATB.AbonadoDia + FilaTotalDEP.AbonadoDia, FilaTotalC.AbonadoCtaCte + FilaTotalD.AbonadoCtaCte + FilaTotalCupon.AbonadoCtaCte + FilaTotalNCV.AbonadoCtaCte + FilaTotalEFC.AbonadoCtaCte + FilaTotalATB.AbonadoCtaCte + FilaTotalDEP.AbonadoCtaCte, FilaTotalC.Anticipo + FilaTotalD.Anticipo + FilaTotalCupon.Anticipo + FilaTotalATB.Anticipo + FilaTotalDEP.Anticipo, FilaTotalC.Vuelto + FilaTotalD.Vuelto + FilaTotalCupon.Vuelto + FilaTotalNCV.Vuelto + FilaTotalEFC.Vuelto + FilaTotalATB.Vuelto + FilaTotalDEP.Vuelto, FilaTotalC.AFecha, FilaTotalC.PagosDP + FilaTotalD.PagosDP + FilaTotalCupon.PagosDP + FilaTotalNCV.PagosDP + FilaTotalEFC.PagosDP + FilaTotalATB.PagosDP + FilaTotalDEP.PagosDP)
+            ' AFecha takes only CHV, the one type given a nonzero value.
+            DataGridView2.Rows.Add("TOTALES", "", FilaTotalC.Recibido + FilaTotalD.Recibido + FilaTotalCupon.Recibido + FilaTotalNCV.Recibido + FilaTotalEFC.Recibido + FilaTotalATB.Recibido + FilaTotalDEP.Recibido, FilaTotalC.AbonadoDia + FilaTotalD.AbonadoDia + FilaTotalCupon.AbonadoDia + FilaTotalNCV.AbonadoDia + FilaTotalEFC.AbonadoDia + FilaTotalATB.AbonadoDia + FilaTotalDEP.AbonadoDia, FilaTotalC.AbonadoCtaCte + FilaTotalD.AbonadoCtaCte + FilaTotalCupon.AbonadoCtaCte + FilaTotalNCV.AbonadoCtaCte + FilaTotalEFC.AbonadoCtaCte + FilaTotalATB.AbonadoCtaCte + FilaTotalDEP.AbonadoCtaCte, FilaTotalC.Anticipo + FilaTotalD.Anticipo + FilaTotalCupon.Anticipo + FilaTotalNCV.Anticipo + FilaTotalEFC.Anticipo + FilaTotalATB.Anticipo + FilaTotalDEP.Anticipo, FilaTotalC.Vuelto + FilaTotalD.Vuelto + FilaTotalCupon.Vuelto + FilaTotalNCV.Vuelto + FilaTotalEFC.Vuelto + FilaTotalATB.Vuelto + FilaTotalDEP.Vuelto, FilaTotalC.AFecha, FilaTotalC.PagosDP + FilaTotalD.PagosDP + FilaTotalCupon.PagosDP + FilaTotalNCV.PagosDP + FilaTotalEFC.PagosDP + FilaTotalATB.PagosDP + FilaTotalDEP.PagosDP)
             DataGridView2.Rows.Item(NroFila).Cells(0).Style.Alignment = DataGridViewContentAlignment.MiddleRight
             ' Styling covers columns 1 to 8, so the grid needs the nine columns that Add fills.
             ' Column 0 is only right-aligned.
@@ -428,8 +436,6 @@ Partial Public Class Form1
         DataGridView2.Rows.Add("", "ATB", FilaDV1.Recibido, FilaDV1.AbonadoDia, FilaDV1.AbonadoCtaCte, FilaDV1.Anticipo, FilaDV1.Vuelto, FilaDV1.AFecha, FilaDV1.PagosDP)
         DataGridView2.Rows.Add("", "DEP", totalesMes3.Recibido, totalesMes3.AbonadoDia, totalesMes3.AbonadoCtaCte, totalesMes3.Anticipo, totalesMes3.Vuelto, totalesMes3.AFecha, totalesMes3.PagosDP)
         NroFila = DataGridView2.Rows.Count
-        ' Unlike the branch row, the grand Anticipo total includes ncv. FilaDV6 never receives
-        ' Anticipo or PagosDP, so EFC adds 0 to those columns.
         DataGridView2.Rows.Add("TOTALES", "", FilaDV2.Recibido + FilaDV3.Recibido + FilaDV4.Recibido + FilaDV5.Recibido + FilaDV6.Recibido + FilaDV1.Recibido + totalesMes3.Recibido, FilaDV2.AbonadoDia + FilaDV3.AbonadoDia + FilaDV4.AbonadoDia + FilaDV5.AbonadoDia + FilaDV6.AbonadoDia + FilaDV1.AbonadoDia + totalesMes3.AbonadoDia, FilaDV2.AbonadoCtaCte + FilaDV3.AbonadoCtaCte + FilaDV4.AbonadoCtaCte + FilaDV5.AbonadoCtaCte + FilaDV6.AbonadoCtaCte + FilaDV1.AbonadoCtaCte + totalesMes3.AbonadoCtaCte, FilaDV2.Anticipo + FilaDV3.Anticipo + FilaDV4.Anticipo + FilaDV5.Anticipo + FilaDV6.Anticipo + FilaDV1.Anticipo + totalesMes3.Anticipo, FilaDV2.Vuelto + FilaDV3.Vuelto + FilaDV4.Vuelto + FilaDV5.Vuelto + FilaDV6.Vuelto + FilaDV1.Vuelto + totalesMes3.Vuelto, FilaDV2.AFecha, FilaDV2.PagosDP + FilaDV3.PagosDP + FilaDV4.PagosDP + FilaDV5.PagosDP + FilaDV6.PagosDP + FilaDV1.PagosDP + totalesMes3.PagosDP)
         DataGridView2.Rows.Item(NroFila).Cells(0).Style.Alignment = DataGridViewContentAlignment.MiddleRight
         For l = 1 To 8

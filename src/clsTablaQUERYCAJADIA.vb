@@ -180,9 +180,6 @@ Public Class clsTablaQUERYCAJADIA
         ' This reloads the fields from the row at the unchanged cursor, so they go back to the
         ' stored values.
         CargaDatos(lcl_Indice)
-        ' Datos is emptied only after the row has been copied. The fields keep the last row's
-        ' values while Count becomes 0, but Indice and CantidadRegistros keep their old numbers.
-        Datos.Clear()
     End Sub
 
     ' Cantidad de registros que posee el objeto Datos.
@@ -211,15 +208,13 @@ Public Class clsTablaQUERYCAJADIA
             Indice = lcl_Indice
         End Get
         Set(ByVal value As Int32)
-            ' The index is only checked against the CantidadRegistros snapshot. With 5 rows a
-            ' value of 5 passes this check; CargaDatos then finds no such row and leaves every
-            ' field at its default.
-            If value > lcl_CantidadRegistros Then
+            ' The index is only checked against the CantidadRegistros snapshot: with 5 rows, 0 to
+            ' 4 are accepted.
+            If value >= lcl_CantidadRegistros Or value < 0 Then
                 Exit Property
             End If
             lcl_Indice = value
-            ' The cursor moves first and the fields are loaded from it afterwards. An out-of-range
-            ' value still moves the cursor but loads nothing.
+            ' The cursor moves first and the fields are loaded from it afterwards.
             CargaDatos(value)
         End Set
     End Property
@@ -1162,9 +1157,9 @@ Public Class clsTablaQUERYCAJADIA
         End Get
         Set(ByVal value As String)
             lcl_ProveedorDeDatos = value
-            ' The string is rebuilt from Data Source and Provider only. Every other key in the
-            ' previous connection string, such as catalog or credentials, is not carried over.
-            Dim oConBuilder As New OleDb.OleDbConnectionStringBuilder With {.DataSource = lcl_DireccionDatos, .Provider = lcl_ProveedorDeDatos}
+            ' SqlClient takes no Provider key, so the string keeps its own keys, catalog and
+            ' credentials included.
+            Dim oConBuilder As New SqlClient.SqlConnectionStringBuilder(lcl_ConnectionString)
             lcl_ConnectionString = oConBuilder.ConnectionString
             oCon.ConnectionString = lcl_ConnectionString
         End Set
@@ -1177,9 +1172,8 @@ Public Class clsTablaQUERYCAJADIA
         End Get
         Set(ByVal value As String)
             lcl_DireccionDatos = value
-            ' The same rebuild happens here: only Data Source and Provider survive, and other keys
-            ' from the previous string are lost.
-            Dim oConBuilder As New OleDb.OleDbConnectionStringBuilder With {.DataSource = lcl_DireccionDatos, .Provider = lcl_ProveedorDeDatos}
+            ' Only the server changes; the other keys of the string are kept.
+            Dim oConBuilder As New SqlClient.SqlConnectionStringBuilder(lcl_ConnectionString) With {.DataSource = lcl_DireccionDatos}
             lcl_ConnectionString = oConBuilder.ConnectionString
             oCon.ConnectionString = lcl_ConnectionString
         End Set
@@ -1205,7 +1199,7 @@ Public Class clsTablaQUERYCAJADIA
         Buscar = 0
         ' IDMAEDPCE is numeric, but the value is quoted. The DataTable filter converts '123' to
         ' the column's type before comparing.
-        aEncontrados = Datos.Select("IDMAEDPCE" & " = '" & sValorClave & "'")
+        aEncontrados = Datos.Select("IDMAEDPCE" & " = '" & Replace(sValorClave, "'", "''") & "'")
         ' This returns how many rows match, not a position. The query yields one row per payment
         ' detail, so one IDMAEDPCE can match several rows.
         Buscar = aEncontrados.Count
@@ -1222,7 +1216,7 @@ Public Class clsTablaQUERYCAJADIA
         Buscar = 0
         ' The column name is wrapped in brackets so names with spaces or reserved words work in
         ' the filter. The value is compared as quoted text.
-        aEncontrados = Datos.Select("[" & sCampo & "]" & " = '" & sValorClave & "'")
+        aEncontrados = Datos.Select("[" & sCampo & "]" & " = '" & Replace(sValorClave, "'", "''") & "'")
         Buscar = aEncontrados.Count
         If Buscar > 0 Then
             CargaDatos(Datos.Rows.IndexOf(aEncontrados(0)))
@@ -1306,8 +1300,8 @@ Public Class clsTablaQUERYCAJADIA
          & ", QUERY.SUEMDP = @SUEMDP" _
          & ", QUERY.CUDP = @CUDP" _
          & ", QUERY.NUCUDP = @NUCUDP" _
-         & ", QUERY.FEEMDP = " & "#" & lcl_FEEMDP.ToString("HH:mm") & "#" _
-         & ", QUERY.FEVEDP = " & "#" & lcl_FEVEDP.ToString("HH:mm") & "#" _
+         & ", QUERY.FEEMDP = @FEEMDP" _
+         & ", QUERY.FEVEDP = @FEVEDP" _
          & ", QUERY.MODP = @MODP" _
          & ", QUERY.TIMODP = @TIMODP" _
          & ", QUERY.TAMODP = " & CorrigeDecimal(lcl_TAMODP) _
@@ -1330,8 +1324,8 @@ Public Class clsTablaQUERYCAJADIA
          & ", QUERY.IMDP = @IMDP" _
          & ", QUERY.NULICO = @NULICO" _
          & ", QUERY.PERIODO = @PERIODO" _
-         & ", QUERY.TUVOPROTES = " & lcl_TUVOPROTES.ToString _
-         & ", QUERY.FECHAPROTE = " & "#" & lcl_FECHAPROTE.ToString("HH:mm") & "#" _
+         & ", QUERY.TUVOPROTES = @TUVOPROTES" _
+         & ", QUERY.FECHAPROTE = @FECHAPROTE" _
          & ", QUERY.RESUMEN = @RESUMEN" _
          & ", QUERY.KOENDOSO = @KOENDOSO" _
          & ", QUERY.NOENDOSO = @NOENDOSO" _
@@ -1340,21 +1334,21 @@ Public Class clsTablaQUERYCAJADIA
          & ", QUERY.ARCHIRSD = @ARCHIRSD" _
          & ", QUERY.IDRSD = " & lcl_IDRSD.ToString _
          & ", QUERY.HORAGRAB = " & lcl_HORAGRAB.ToString _
-         & ", QUERY.LAHORA = " & "#" & lcl_LAHORA.ToString("HH:mm") & "#" _
+         & ", QUERY.LAHORA = @LAHORA" _
          & ", QUERY.CUOTAS = " & lcl_CUOTAS.ToString _
          & ", QUERY.REFERENCIA = " & CorrigeDecimal(lcl_REFERENCIA) _
          & ", QUERY.VADONDP = " & CorrigeDecimal(lcl_VADONDP) _
          & ", QUERY.IDMAEDPTB = " & lcl_IDMAEDPTB.ToString _
          & ", QUERY.LEY20956 = " & CorrigeDecimal(lcl_LEY20956) _
          & ", QUERY.VAASDP2 = " & CorrigeDecimal(lcl_VAASDP2) _
-         & ", QUERY.FEASDP = " & "#" & lcl_FEASDP.ToString("HH:mm") & "#" _
+         & ", QUERY.FEASDP = @FEASDP" _
          & ", QUERY.TIDOPA = @TIDOPA" _
          & ", QUERY.IDRST = " & lcl_IDRST.ToString _
          & ", QUERY.ARCHIRST = @ARCHIRST" _
-         & ", QUERY.FEEMDO = " & "#" & lcl_FEEMDO.ToString("HH:mm") & "#" _
+         & ", QUERY.FEEMDO = @FEEMDO" _
          & ", QUERY.NUDOPA = @NUDOPA" _
-         & ", QUERY.ULTVEN = " & "#" & lcl_ULTVEN.ToString("HH:mm") & "#" _
-         & ", QUERY.FEER = " & "#" & lcl_FEER.ToString("HH:mm") & "#" _
+         & ", QUERY.ULTVEN = @ULTVEN" _
+         & ", QUERY.FEER = @FEER" _
          & ", QUERY.ESTADO = @ESTADO" _
          & ", QUERY.ABONADO = " & CorrigeDecimal(lcl_ABONADO) _
          & ", QUERY.VALOR = " & CorrigeDecimal(lcl_VALOR) _
@@ -1407,12 +1401,20 @@ Public Class clsTablaQUERYCAJADIA
             .AddWithValue("@NOKOENCE", If(lcl_NOKOENCE, ""))
             .AddWithValue("@ANTI", If(lcl_ANTI, ""))
             .AddWithValue("@OTRO", If(lcl_OTRO, ""))
+            .AddWithValue("@TUVOPROTES", lcl_TUVOPROTES)
+            .AddWithValue("@FEEMDP", lcl_FEEMDP)
+            .AddWithValue("@FEVEDP", lcl_FEVEDP)
+            .AddWithValue("@FECHAPROTE", lcl_FECHAPROTE)
+            .AddWithValue("@LAHORA", lcl_LAHORA)
+            .AddWithValue("@FEASDP", lcl_FEASDP)
+            .AddWithValue("@FEEMDO", lcl_FEEMDO)
+            .AddWithValue("@ULTVEN", lcl_ULTVEN)
+            .AddWithValue("@FEER", lcl_FEER)
         End With
 
         ' Intenta ejecutar la consulta.
         Try
-            ' Any failure is shown in a message box and reported as 0 rows. The code below still
-            ' runs in that case.
+            ' Any failure is shown in a message box and reported as 0 rows.
             iCantidadRegistros = oCmd.UpdateCommand.ExecuteNonQuery()
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -1422,6 +1424,8 @@ Public Class clsTablaQUERYCAJADIA
         ' does not hold a connection open.
         oCmd.Dispose()
         oCon.Close()
+        ' Datos is left as it is when no row was updated.
+        If iCantidadRegistros = 0 Then Return 0
 
         ' Consulta el registro en la colecci=n.
         aRegistro = Datos.Select("IDMAEDPCE" & " = '" & lcl_IDMAEDPCE & "'")
@@ -1521,8 +1525,7 @@ Public Class clsTablaQUERYCAJADIA
         & " = " & lcl_IDMAEDPCE.ToString _
         & "", oCon)}
         Try
-            ' A failure is shown in a message box and reported as 0. The row is still removed from
-            ' Datos below.
+            ' A failure is shown in a message box and reported as 0, and Datos keeps the row.
             iCantidadRegistros = oCmd.DeleteCommand.ExecuteNonQuery()
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -1533,9 +1536,9 @@ Public Class clsTablaQUERYCAJADIA
         aRegistro = Datos.Select("IDMAEDPCE" & " = '" & lcl_IDMAEDPCE & "'")
 
         ' Borra de la colecci=n.
-        Datos.Rows.Remove(aRegistro(0))
-        ' By now the first row with the current IDMAEDPCE has been removed from Datos whatever the
-        ' DELETE returned, and that row had to exist. lcl_Indice is unchanged, so it now points at
+        If iCantidadRegistros > 0 And aRegistro.Length > 0 Then Datos.Rows.Remove(aRegistro(0))
+        ' After a DELETE that removed rows, the first row with the current IDMAEDPCE, if Datos
+        ' holds one, has been removed from Datos too. lcl_Indice is unchanged, so it now points at
         ' the following row, or one past the end if the deleted row was last. The fields still
         ' hold the deleted values, and other detail rows with the same id remain.
         oCmd.Dispose()
@@ -1569,8 +1572,8 @@ Public Class clsTablaQUERYCAJADIA
 
         ' Agrega los par=metros a la consulta.
         For Each oParam In lcl_Parametros
-            ' A SqlParameter can belong to only one parameter collection at a time, so each call
-            ' needs SqlParameter objects that have not been added to another command.
+            ' A SqlParameter can belong to only one parameter collection at a time; the end of
+            ' this function releases them.
             oCmd.SelectCommand.Parameters.Add(oParam)
         Next
 
@@ -1629,8 +1632,10 @@ Public Class clsTablaQUERYCAJADIA
                     MsgBox(ex.Message)
                 End Try
         End Select
-        ' The adapter is disposed and the connection closed on every path, because each branch
-        ' catches its own exceptions.
+        ' The parameters are released, so the next call can add them again. The adapter is
+        ' disposed and the connection closed on every path, because each branch catches its own
+        ' exceptions.
+        oCmd.SelectCommand.Parameters.Clear()
         oCmd.Dispose()
         oCon.Close()
         Return iCantidadRegistros
@@ -1697,7 +1702,7 @@ Public Class clsTablaQUERYCAJADIA
         sCmd = _
         "DECLARE @FINI AS DATE " & _
         "DECLARE @FFIN AS DATE " & _
-        "DECLARE @SUC VARCHAR(2) " & _
+        "DECLARE @SUC VARCHAR(3) " & _
         "SET @SUC = @SUCURSAL " & _
         "SET @FINI=" & FechaInicialStr & " " & _
         "SET @FFIN=" & FechaFinalStr & " " & _
@@ -1751,6 +1756,7 @@ Public Class clsTablaQUERYCAJADIA
         ' Fill never returns a negative count, so -1 can only mean that no attempt has succeeded
         ' yet.
         lcl_CantidadRegistros = -1
+        Dim iIntentos As Integer = 0
         ' Intenta la conexi=n con la base de datos varias veces
         ' hasta que responda
         While lcl_CantidadRegistros = -1
@@ -1760,8 +1766,13 @@ Public Class clsTablaQUERYCAJADIA
                 lcl_CantidadRegistros = oCmd.Fill(Datos)
             Catch ex As Exception
                 lcl_CantidadRegistros = -1
-                ' DoEvents keeps the window responsive between attempts. The loop has no attempt
-                ' limit and ends only when a Fill completes.
+                ' After three failed attempts the error is shown and Datos stays empty.
+                iIntentos += 1
+                If iIntentos = 3 Then
+                    MsgBox(ex.Message)
+                    lcl_CantidadRegistros = 0
+                End If
+                ' DoEvents keeps the window responsive between attempts.
                 Application.DoEvents()
             End Try
         End While

@@ -92,14 +92,12 @@ Public Class clsTablaQUERYCUADRECAJA
     End Sub
 
     ''' <summary>
-    ''' The current row is reloaded before Datos is cleared, so the totals keep that row's values
-    ''' while the table ends up empty. The index is not changed.
+    ''' The totals go back to the current row's values. The index is not changed.
     ''' </summary>
     Public Sub Cancelar()
         lcl_Nuevo = False
         LimpiaDatos()
         CargaDatos(lcl_Indice)
-        Datos.Clear()
     End Sub
 
     ''' <summary>
@@ -130,9 +128,8 @@ Public Class clsTablaQUERYCUADRECAJA
         End Get
         Set(ByVal Value As Integer)
 
-            ' An index equal to CantidadRegistros is accepted. CargaDatos then finds no such row
-            ' and leaves every total at zero. BOF and EOF are not updated here.
-            If Value > lcl_CantidadRegistros Then Exit Property
+            ' Only 0 to CantidadRegistros - 1 are accepted. BOF and EOF are not updated here.
+            If Value >= lcl_CantidadRegistros Or Value < 0 Then Exit Property
 
             lcl_Indice = Value
 
@@ -147,7 +144,7 @@ Public Class clsTablaQUERYCUADRECAJA
         ' than the previous row's value.
         LimpiaDatos()
 
-        If Datos.Rows.Count = 0 Or vIndice >= Datos.Rows.Count Then Exit Sub
+        If Datos.Rows.Count = 0 Or vIndice < 0 Or vIndice >= Datos.Rows.Count Then Exit Sub
 
         ' Each column is checked before reading, so results from EjecutaQry that lack some of
         ' these columns still load.
@@ -454,12 +451,9 @@ Public Class clsTablaQUERYCUADRECAJA
         Set(ByVal Value As String)
             lcl_ProveedorDeDatos = Value
 
-            ' The rebuilt string holds only DataSource and Provider. Any other key set through
-            ' ConnectionString is dropped.
-            Dim oBuilder As New OleDb.OleDbConnectionStringBuilder()
-
-            oBuilder.DataSource = lcl_DireccionDatos
-            oBuilder.Provider = lcl_ProveedorDeDatos
+            ' SqlClient takes no Provider key, so the string keeps its own keys, catalog and
+            ' credentials included.
+            Dim oBuilder As New SqlClient.SqlConnectionStringBuilder(lcl_ConnectionString)
 
             lcl_ConnectionString = oBuilder.ConnectionString
 
@@ -477,10 +471,10 @@ Public Class clsTablaQUERYCUADRECAJA
 
             lcl_DireccionDatos = Value
 
-            Dim oBuilder As New OleDb.OleDbConnectionStringBuilder()
+            ' Only the server changes; the other keys of the string are kept.
+            Dim oBuilder As New SqlClient.SqlConnectionStringBuilder(lcl_ConnectionString)
 
             oBuilder.DataSource = lcl_DireccionDatos
-            oBuilder.Provider = lcl_ProveedorDeDatos
 
             lcl_ConnectionString = oBuilder.ConnectionString
 
@@ -506,7 +500,7 @@ Public Class clsTablaQUERYCUADRECAJA
 
         Dim dRows() As DataRow
 
-        dRows = Datos.Select("[" + sCampo + "] = '" + sValorClave + "'")
+        dRows = Datos.Select("[" + sCampo + "] = '" + Replace(sValorClave, "'", "''") + "'")
         Buscar = dRows.Count
         If Buscar > 0 Then
             CargaDatos(Datos.Rows.IndexOf(dRows(0)))
@@ -636,6 +630,8 @@ Public Class clsTablaQUERYCUADRECAJA
                 End Try
         End Select
 
+        ' The parameters are released, so the next call can add them again.
+        oData.SelectCommand.Parameters.Clear()
         oData.Dispose()
         oCon.Close()
 
@@ -729,13 +725,19 @@ Public Class clsTablaQUERYCUADRECAJA
         ' call keeps pointing at the old, emptied one.
         Datos = New DataTable
         lcl_CantidadRegistros = -1
-        ' The loop ends only when Fill returns. An exception leaves the count at -1, so the same
-        ' query is run again after pumping pending window messages, and the caller stays blocked
-        ' until a fill succeeds.
+        Dim iIntentos As Integer = 0
+        ' An exception leaves the count at -1, so the same query is run again after pumping
+        ' pending window messages. After three failed attempts the error is shown and Datos stays
+        ' empty.
         While lcl_CantidadRegistros = -1
             Try
                 lcl_CantidadRegistros = oDa.Fill(Datos)
             Catch ex As Exception
+                iIntentos += 1
+                If iIntentos = 3 Then
+                    MsgBox(ex.Message)
+                    lcl_CantidadRegistros = 0
+                End If
                 Application.DoEvents()
             End Try
         End While

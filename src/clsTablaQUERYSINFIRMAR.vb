@@ -45,15 +45,13 @@ Public Class clsTablaQUERYSINFIRMAR
     End Sub
 
     ''' <summary>
-    ''' The fields are reloaded from the current row before Datos is emptied. Afterwards the
-    ''' properties hold that row's values, but the table has no rows for navigation or Buscar until
-    ''' data is loaded again.
+    ''' The fields are reloaded from the current row, so the properties hold that row's values
+    ''' again.
     ''' </summary>
     Public Sub Cancelar()
         lcl_Nuevo = False
         LimpiaDatos()
         CargaDatos(lcl_Indice)
-        Datos.Clear()
     End Sub
 
     ''' <summary>
@@ -86,10 +84,8 @@ Public Class clsTablaQUERYSINFIRMAR
             Return (lcl_Indice)
         End Get
         Set(ByVal value As Integer)
-            ' Only the upper bound is checked, and a value equal to the count passes. A value at
-            ' or past the end, or below zero, is still stored, and CargaDatos then leaves every
-            ' field cleared.
-            If value > lcl_CantidadRegistros Then
+            ' Only 0 to CantidadRegistros - 1 are accepted.
+            If value >= lcl_CantidadRegistros Or value < 0 Then
                 Exit Property
             End If
 
@@ -361,12 +357,9 @@ Public Class clsTablaQUERYSINFIRMAR
         Set(ByVal value As String)
             lcl_ProveedorDeDatos = value
 
-            ' The new string holds only Data Source. Database, login and other keys from the
-            ' earlier string are dropped, and the provider value is stored but not written into
-            ' it.
-            Dim csb As New SqlClient.SqlConnectionStringBuilder
-
-            csb.DataSource = lcl_DireccionDatos
+            ' SqlClient takes no Provider key, so the provider value is stored but not written
+            ' into the string, which keeps its own keys, catalog and credentials included.
+            Dim csb As New SqlClient.SqlConnectionStringBuilder(lcl_ConnectionString)
 
             lcl_ConnectionString = csb.ConnectionString
 
@@ -383,13 +376,10 @@ Public Class clsTablaQUERYSINFIRMAR
         Set(ByVal value As String)
             lcl_DireccionDatos = value
 
-            ' Rebuilds the string from address and provider alone and drops any other keys from
-            ' the earlier string.
-            Dim csb As New OleDb.OleDbConnectionStringBuilder
+            ' Only the server changes; the other keys of the string are kept.
+            Dim csb As New SqlClient.SqlConnectionStringBuilder(lcl_ConnectionString)
 
             csb.DataSource = lcl_DireccionDatos
-
-            csb.Provider = lcl_ProveedorDeDatos
 
             lcl_ConnectionString = csb.ConnectionString
 
@@ -408,7 +398,7 @@ Public Class clsTablaQUERYSINFIRMAR
     End Property
 
     Public Function Buscar(ByVal sValorClave As String) As Integer
-        Dim dRows = Datos.Select("IDMAEEDO = '" & sValorClave & "'")
+        Dim dRows = Datos.Select("IDMAEEDO = '" & Replace(sValorClave, "'", "''") & "'")
 
         Buscar = dRows.Count
 
@@ -423,7 +413,7 @@ Public Class clsTablaQUERYSINFIRMAR
     End Function
 
     Public Function Buscar(ByVal sValorClave As String, ByVal sCampo As String) As Integer
-        Dim dRows = Datos.Select("[" & sCampo & "] = '" & sValorClave & "'")
+        Dim dRows = Datos.Select("[" & sCampo & "] = '" & Replace(sValorClave, "'", "''") & "'")
 
         Buscar = dRows.Count
 
@@ -542,9 +532,11 @@ Public Class clsTablaQUERYSINFIRMAR
 
         oUpdDta.Dispose()
         oCon.Close()
+        ' Datos is left as it is when no row was updated.
+        If reg = 0 Then Return reg
 
         ' Datos must hold a row with this IDMAEEDO and every column listed below, or dRows(0) and
-        ' Item fail. The local row is overwritten whatever the update returned.
+        ' Item fail.
         Dim dRows() As DataRow
         dRows = Datos.Select("IDMAEEDO = '" & lcl_IDMAEEDO & "'")
         dRows(0).BeginEdit()
@@ -588,13 +580,12 @@ Public Class clsTablaQUERYSINFIRMAR
 
         Dim drBorrado() As DataRow
 
-        ' As in Guardar, the row must be in Datos, and it is removed whatever the DELETE returned.
         drBorrado = Datos.Select("IDMAEEDO = '" & lcl_IDMAEEDO & "'")
 
-        ' Remove detaches the row at once, so later rows shift down by one. lcl_Indice and the
-        ' field values are left as they were and still hold the removed document's position and
-        ' data.
-        Datos.Rows.Remove(drBorrado(0))
+        ' Only a row that the DELETE removed leaves Datos. Remove detaches it at once, so later
+        ' rows shift down by one. lcl_Indice and the field values are left as they were and still
+        ' hold the removed document's position and data.
+        If reg > 0 And drBorrado.Length > 0 Then Datos.Rows.Remove(drBorrado(0))
 
         oDelDta.Dispose()
         oCon.Close()
@@ -674,6 +665,8 @@ Public Class clsTablaQUERYSINFIRMAR
                 End Try
         End Select
 
+        ' The parameters are released, so the next call can add them again.
+        da.SelectCommand.Parameters.Clear()
         da.Dispose()
         oCon.Close()
 

@@ -75,7 +75,6 @@ Public Class clsTablaResumen
         lcl_Nuevo = False
         LimpiaDatos()
         CargaDatos(lcl_Indice)
-        Datos.Clear()
     End Sub
 
     ''' <summary>
@@ -105,10 +104,8 @@ Public Class clsTablaResumen
             Indice = lcl_Indice
         End Get
         Set(ByVal Value As Integer)
-            ' Only values above CantidadRegistros are rejected. An index equal to the count, or a
-            ' negative one, is stored anyway, and CargaDatos then leaves every field at zero. For
-            ' example, with one row, Indice = 1 is accepted and the fields are cleared.
-            If Value > lcl_CantidadRegistros Then Exit Property
+            ' Only 0 to CantidadRegistros - 1 are accepted.
+            If Value >= lcl_CantidadRegistros Or Value < 0 Then Exit Property
             lcl_Indice = Value
             CargaDatos(Value)
         End Set
@@ -367,11 +364,9 @@ Public Class clsTablaResumen
         End Get
         Set(ByVal Value As String)
             lcl_ProveedorDeDatos = Value
-            ' The string is rebuilt from Provider and Data Source alone, so any other keys set
-            ' through ConnectionString are dropped.
-            Dim x As New OleDbConnectionStringBuilder
-            x.DataSource = lcl_DireccionDatos
-            x.Provider = lcl_ProveedorDeDatos
+            ' SqlClient takes no Provider key, so the string keeps its own keys, catalog and
+            ' credentials included.
+            Dim x As New SqlConnectionStringBuilder(lcl_ConnectionString)
             lcl_ConnectionString = x.ConnectionString
             oCon.ConnectionString = lcl_ConnectionString
         End Set
@@ -383,9 +378,9 @@ Public Class clsTablaResumen
         End Get
         Set(ByVal Value As String)
             lcl_DireccionDatos = Value
-            Dim x As New OleDbConnectionStringBuilder
+            ' Only the server changes; the other keys of the string are kept.
+            Dim x As New SqlConnectionStringBuilder(lcl_ConnectionString)
             x.DataSource = lcl_DireccionDatos
-            x.Provider = lcl_ProveedorDeDatos
             lcl_ConnectionString = x.ConnectionString
             oCon.ConnectionString = lcl_ConnectionString
         End Set
@@ -548,7 +543,9 @@ Public Class clsTablaResumen
                     EjecutaQry = Registros
 
             End Select
-            ' Disposing the adapter does not close the connection, so it is closed separately.
+            ' The parameters are released, so the next call can add them again. Disposing the
+            ' adapter does not close the connection, so it is closed separately.
+            Da.SelectCommand.Parameters.Clear()
             Da.Dispose()
 
         oCon.Close()
@@ -573,8 +570,8 @@ Public Class clsTablaResumen
             oCon.ConnectionString = lcl_ConnectionString
         End If
 
-        ' Returns a single row whose columns are scalar subqueries over MAEEDO for the date @FECHA
-        ' and SUDO 'CH', one group per TIDO: FCV, BLV, NCV and FDV. COUNT gives 0 when a date has
+        ' Returns a single row whose columns are scalar subqueries over MAEEDO for the date @FECHA,
+        ' given in Parametros, and SUDO 'CH', one group per TIDO: FCV, BLV, NCV and FDV. COUNT gives 0 when a date has
         ' no documents, but SUM gives NULL, except in the two FDV sums wrapped in COALESCE.
         ' CargaDatos turns the remaining NULLs into 0.
         Dim Da As New SqlDataAdapter("SELECT FACTURAS=(SELECT COUNT(MAEEDO.TIDO) FROM MAEEDO WHERE MAEEDO.FEEMDO =@FECHA AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = 'CH'), " & _
@@ -591,11 +588,16 @@ Public Class clsTablaResumen
                                      "TOTALNOTASDEBITO=COALESCE( (SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.FEEMDO=@FECHA AND MAEEDO.TIDO='FDV' AND MAEEDO.SUDO = 'CH'),0) " _
                                     , oCon)
 
+        For Each Parametro As SqlParameter In lcl_Parametros
+            Da.SelectCommand.Parameters.Add(Parametro)
+        Next
+
         Datos.Clear()
 
         ' CantidadRegistros is taken from this Fill. The Indice setter checks against it, so it
         ' must be refreshed whenever Datos changes.
         lcl_CantidadRegistros = Da.Fill(Datos)
+        Da.SelectCommand.Parameters.Clear()
         Da.Dispose()
         ' Fill opens a closed connection itself and closes it again. This Close covers the case
         ' where the connection was already open.

@@ -42,4 +42,19 @@ Public Class DocumentosTests
         Assert.Empty(Filas(oPrograma.DataGridView3))
     End Sub
 
+    ' The list's class keeps its connection usable: another server address keeps the database and
+    ' the login, removing a document absent from Datos fails without leaving the connection open,
+    ' and the parameters serve again.
+    <Fact>
+    Public Sub DocumentosConParametrosSeConsultanOtraVez()
+        Documentos()
+        Dim oDocumentos As New clsTablaQUERYSINFIRMAR With {.ConnectionString = sConexion, .DireccionDatos = "db.example,8058"}
+        oDocumentos.RecargaDatosTabla()
+        oDocumentos.NuevoRegistro()
+        Assert.Single(Mensajes(Sub() oDocumentos.Eliminar()))
+        oDocumentos.Parametros.Add(New Data.SqlClient.SqlParameter("@TIDOELEC", 1))
+        Assert.Equal(3, oDocumentos.EjecutaQry("SELECT * FROM MAEEDO WHERE TIDOELEC = @TIDOELEC"))
+        Assert.Equal(3, oDocumentos.EjecutaQry("SELECT * FROM MAEEDO WHERE TIDOELEC = @TIDOELEC"))
+    End Sub
+
 End Class

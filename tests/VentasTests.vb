@@ -58,4 +58,19 @@ Public Class VentasTests
         Assert.Equal(vbTab & "TOTAL GENERAL" & vbTab & "6" & vbTab & "3100" & vbTab & "589" & vbTab & "3689", aLineas(17))
     End Sub
 
+    ' The day's summary of clsTablaResumen takes its @FECHA from Parametros, which serve again;
+    ' another server address keeps the database and the login.
+    <Fact>
+    Public Sub ResumenDelDiaConFechaEnParametros()
+        Ejecutar("INSERT INTO MAEEDO (IDMAEEDO, TIDO, NUDO, SUDO, FEEMDO, VANEDO, VABRDO) VALUES (11, 'FCV', '11', 'CH', '2026-03-10', 100, 119)")
+        Dim oResumen As New clsTablaResumen With {.DireccionDatos = "db.example,8058"}
+        oResumen.Parametros.Add(New Data.SqlClient.SqlParameter("@FECHA", New Date(2026, 3, 10)))
+        oResumen.RecargaDatosTabla()
+        oResumen.MoveFirst()
+        Assert.Equal(1, oResumen.FACTURAS)
+        Assert.Equal(119.0, oResumen.TOTALFACTURAS)
+        Assert.Equal(9, oResumen.EjecutaQry("SELECT * FROM MAEEDO WHERE FEEMDO = @FECHA"))
+        Assert.Equal(9, oResumen.EjecutaQry("SELECT * FROM MAEEDO WHERE FEEMDO = @FECHA"))
+    End Sub
+
 End Class

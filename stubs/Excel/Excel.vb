@@ -145,12 +145,26 @@ Public Class Range
     End Sub
 End Class
 
+' Colours, as in Excel, are OLE numbers (&HBBGGRR); a value of another kind is refused.
+Public MustInherit Class ConColor
+    Private lcl_Color As Integer
+
+    Public Property Color As Object
+        Get
+            Return lcl_Color
+        End Get
+        Set(ByVal value As Object)
+            lcl_Color = CInt(value)
+        End Set
+    End Property
+End Class
+
 Public Class Font
+    Inherits ConColor
     Public Property Size As Object
     Public Property Bold As Object
-    Public Property Color As Object
 End Class
 
 Public Class Interior
-    Public Property Color As Object
+    Inherits ConColor
 End Class
