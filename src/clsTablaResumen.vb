@@ -571,9 +571,9 @@ Public Class clsTablaResumen
         End If
 
         ' Returns a single row whose columns are scalar subqueries over MAEEDO for the date @FECHA,
-        ' given in Parametros, and SUDO 'CH', one group per TIDO: FCV, BLV, NCV and FDV. COUNT gives 0 when a date has
-        ' no documents, but SUM gives NULL, except in the two FDV sums wrapped in COALESCE.
-        ' CargaDatos turns the remaining NULLs into 0.
+        ' given in Parametros, and SUDO 'CH', one group per TIDO: FCV, BLV, NCV and FDV. COUNT
+        ' gives 0 when a date has no documents, but SUM gives NULL, except in the two FDV sums
+        ' wrapped in COALESCE. CargaDatos turns the remaining NULLs into 0.
         Dim Da As New SqlDataAdapter("SELECT FACTURAS=(SELECT COUNT(MAEEDO.TIDO) FROM MAEEDO WHERE MAEEDO.FEEMDO =@FECHA AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = 'CH'), " & _
                                      "NETOFACTURAS=(SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.FEEMDO=@FECHA AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = 'CH'), " & _
                                      "TOTALFACTURAS=(SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.FEEMDO=@FECHA AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = 'CH'), " & _
