@@ -7,8 +7,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Sub CuadreDia()
-        Dim oCajaDia As New clsTablaQUERYCUADRECAJA
-        Dim oCajaMes As New clsTablaQUERYCAJADIA
+        Dim oCaja As New clsTablaQUERYCAJADIA
         Dim oSucursal As clsTablaTABSU
         Dim aSucursal As String
         Dim sSucursal = My.Settings.Sucursales
@@ -24,16 +23,16 @@ Partial Public Class Form1
         Dim oEfectivoDia As New _Totales
         Dim oTarjetaDia As New _Totales
         Dim oDepositoDia As New _Totales
-        Dim oEfectivoMes As New _Totales
+        Dim oEfectivoBoleta As New _Totales
         Dim oAtb As New _Totales
         Dim oNCDia As New _Totales
-        Dim oNCEfectivoMes As New _Totales
-        Dim oNCChequeDia As New _Totales
-        Dim oNCEfectivoDia As New _Totales
-        Dim oDepositoDiaMes As New _Totales
-        Dim oEfectivoMesSinCostoVenta As New _Totales
-        Dim oTarjetaMesSinCostoVenta As New _Totales
-        Dim oAtbMesSinCostoVenta As New _Totales
+        Dim oNCTotal As New _Totales
+        Dim oChequeTotal As New _Totales
+        Dim oEfectivoTotal As New _Totales
+        Dim oDepositoTotal As New _Totales
+        Dim oEfectivoBoletaTotal As New _Totales
+        Dim oTarjetaTotal As New _Totales
+        Dim oAtbTotal As New _Totales
 
         ' The branch table is loaded once, and Buscar positions on one of its rows on each pass.
         oSucursal.RecargaDatosTabla()
@@ -44,23 +43,23 @@ Partial Public Class Form1
         ' clicks included, run while the method is still working.
         Application.DoEvents()
 
-        Dim foolishdp As String = ""
+        Dim sNUDPAnterior As String = ""
         Dim nLey20956 As Double = 0
-        Dim cual As Integer
+        Dim nFila As Integer
         For Each aSucursal In vSucursal
             ' Branches are looked up by name (NOKOSU) from the comma-separated setting. Split does
             ' not trim, so a space after a comma becomes part of the name.
             oSucursal.Buscar(aSucursal, "NOKOSU")
-            oCajaMes.Sucursal = oSucursal.KOSU.Trim
+            oCaja.Sucursal = oSucursal.KOSU.Trim
             ' Equal start and end dates restrict the query to the chosen day.
-            oCajaMes.FechaInicial = DateTimePicker1.Value
-            oCajaMes.FechaFinal = DateTimePicker1.Value
-            oCajaMes.RecargaDatosTabla()
+            oCaja.FechaInicial = DateTimePicker1.Value
+            oCaja.FechaFinal = DateTimePicker1.Value
+            oCaja.RecargaDatosTabla()
             ' A first load that failed leaves no columns to select from.
-            If oCajaMes.Datos.Columns.Count = 0 Then Exit For
+            If oCaja.Datos.Columns.Count = 0 Then Exit For
             'Totales Cheques
-            Dim aRows() As DataRow = oCajaMes.Datos.Select("TIDP='CHV'")
-            foolishdp = ""
+            Dim aRows() As DataRow = oCaja.Datos.Select("TIDP='CHV'")
+            sNUDPAnterior = ""
             ' This resets the previous branch's figures. Assigning members right after Nothing
             ' relies on _Totales being a value type, where Nothing sets every field to zero.
             oChequeDia = Nothing
@@ -71,8 +70,8 @@ Partial Public Class Form1
                 ' merged, so the rows of one payment must come consecutively from Select. Example:
                 ' a 500 cheque settling invoices of 300 and 200 gives two rows, with Recibido 500
                 ' and AbonadoDia 500.
-                If aRow("NUDP") <> foolishdp Then
-                    foolishdp = aRow("NUDP")
+                If aRow("NUDP") <> sNUDPAnterior Then
+                    sNUDPAnterior = aRow("NUDP")
                     oChequeDia.Recibido += aRow("VADP")
                 End If
                 If Trim(aRow("OTRO")) <> "ANTICIPO" Then
@@ -100,29 +99,29 @@ Partial Public Class Form1
             ' #yyyy-MM-dd#, a form DataTable expressions accept regardless of culture. Compute
             ' returns DBNull when no row matches, hence the 0. IIf evaluates both arguments, so
             ' the query runs twice.
-            oChequeDia.AFecha = IIf(IsDBNull(oCajaMes.Datos.Compute("SUM(VAASDP2)", "TIDP='CHV' AND FEVEDP > #" & DateTimePicker1.Value.Year.ToString & "-" & Format(DateTimePicker1.Value.Month, "00") & "-" & Format(DateTimePicker1.Value.Day, "00") & "#")), 0, oCajaMes.Datos.Compute("SUM(VAASDP2)", "TIDP='CHV' AND FEVEDP > #" & DateTimePicker1.Value.Year.ToString & "-" & Format(DateTimePicker1.Value.Month, "00") & "-" & Format(DateTimePicker1.Value.Day, "00") & "#"))
-            ' The oNC*, *MesSinCostoVenta and oDepositoDiaMes totals are created once before the
-            ' loop and never reset. They add up every branch for the final block.
-            oNCChequeDia.Recibido += oChequeDia.Recibido
-            oNCChequeDia.AbonadoCtaCte += oChequeDia.AbonadoCtaCte
-            oNCChequeDia.AbonadoDia += oChequeDia.AbonadoDia
-            oNCChequeDia.Vuelto += oChequeDia.Vuelto
-            oNCChequeDia.AFecha += oChequeDia.AFecha
-            oNCChequeDia.Anticipo += oChequeDia.Anticipo
-            oNCChequeDia.PagosDP += oChequeDia.PagosDP
+            oChequeDia.AFecha = IIf(IsDBNull(oCaja.Datos.Compute("SUM(VAASDP2)", "TIDP='CHV' AND FEVEDP > #" & DateTimePicker1.Value.Year.ToString & "-" & Format(DateTimePicker1.Value.Month, "00") & "-" & Format(DateTimePicker1.Value.Day, "00") & "#")), 0, oCaja.Datos.Compute("SUM(VAASDP2)", "TIDP='CHV' AND FEVEDP > #" & DateTimePicker1.Value.Year.ToString & "-" & Format(DateTimePicker1.Value.Month, "00") & "-" & Format(DateTimePicker1.Value.Day, "00") & "#"))
+            ' The *Total accumulators are created once before the loop and never reset. They add
+            ' up every branch for the final block.
+            oChequeTotal.Recibido += oChequeDia.Recibido
+            oChequeTotal.AbonadoCtaCte += oChequeDia.AbonadoCtaCte
+            oChequeTotal.AbonadoDia += oChequeDia.AbonadoDia
+            oChequeTotal.Vuelto += oChequeDia.Vuelto
+            oChequeTotal.AFecha += oChequeDia.AFecha
+            oChequeTotal.Anticipo += oChequeDia.Anticipo
+            oChequeTotal.PagosDP += oChequeDia.PagosDP
             'Totales Efectivo 
-            aRows = oCajaMes.Datos.Select("TIDP='EFV'")
-            foolishdp = ""
+            aRows = oCaja.Datos.Select("TIDP='EFV'")
+            sNUDPAnterior = ""
             oEfectivoDia = Nothing
             nLey20956 = 0
-            Dim nCambioRecibido As Double = 0
+            Dim nVADPAnterior As Double = 0
             For Each aRow As DataRow In aRows
                 ' Cash also starts a new payment when VADP changes under the same NUDP. Two cash
                 ' payments that share a number but differ in amount are both counted. Two adjacent
                 ' ones with equal number and amount count once.
-                If aRow("NUDP") <> foolishdp Or nCambioRecibido <> aRow("VADP") Then
-                    foolishdp = aRow("NUDP")
-                    nCambioRecibido = aRow("VADP")
+                If aRow("NUDP") <> sNUDPAnterior Or nVADPAnterior <> aRow("VADP") Then
+                    sNUDPAnterior = aRow("NUDP")
+                    nVADPAnterior = aRow("VADP")
                     oEfectivoDia.Recibido += aRow("VADP")
                 End If
                 If Trim(aRow("OTRO")) <> "ANTICIPO" Then
@@ -152,22 +151,22 @@ Partial Public Class Form1
             ' cash row may be off by up to 99 or by any deficit.
             If oEfectivoDia.Anticipo < 100 Then oEfectivoDia.Anticipo = 0
             oEfectivoDia.AFecha = 0
-            oNCEfectivoDia.Recibido += oEfectivoDia.Recibido
-            oNCEfectivoDia.AbonadoCtaCte += oEfectivoDia.AbonadoCtaCte
-            oNCEfectivoDia.AbonadoDia += oEfectivoDia.AbonadoDia
-            oNCEfectivoDia.Vuelto += oEfectivoDia.Vuelto
-            oNCEfectivoDia.Anticipo += oEfectivoDia.Anticipo
-            oNCEfectivoDia.AFecha += oEfectivoDia.AFecha
-            oNCEfectivoDia.PagosDP += oEfectivoDia.PagosDP
+            oEfectivoTotal.Recibido += oEfectivoDia.Recibido
+            oEfectivoTotal.AbonadoCtaCte += oEfectivoDia.AbonadoCtaCte
+            oEfectivoTotal.AbonadoDia += oEfectivoDia.AbonadoDia
+            oEfectivoTotal.Vuelto += oEfectivoDia.Vuelto
+            oEfectivoTotal.Anticipo += oEfectivoDia.Anticipo
+            oEfectivoTotal.AFecha += oEfectivoDia.AFecha
+            oEfectivoTotal.PagosDP += oEfectivoDia.PagosDP
 
             'Totales Tarjeta
-            aRows = oCajaMes.Datos.Select("TIDP='TJV'")
-            foolishdp = ""
+            aRows = oCaja.Datos.Select("TIDP='TJV'")
+            sNUDPAnterior = ""
             oTarjetaDia = Nothing
             nLey20956 = 0
             For Each aRow As DataRow In aRows
-                If aRow("NUDP") <> foolishdp Then
-                    foolishdp = aRow("NUDP")
+                If aRow("NUDP") <> sNUDPAnterior Then
+                    sNUDPAnterior = aRow("NUDP")
                     oTarjetaDia.Recibido += aRow("VADP")
                 End If
                 If Trim(aRow("OTRO")) <> "ANTICIPO" Then
@@ -197,24 +196,24 @@ Partial Public Class Form1
                 oTarjetaDia.Anticipo = (oTarjetaDia.Recibido - (oTarjetaDia.AbonadoCtaCte + oTarjetaDia.AbonadoDia + oTarjetaDia.Vuelto + oTarjetaDia.PagosDP))
             End If
             oTarjetaDia.AFecha = 0
-            oTarjetaMesSinCostoVenta.Recibido += oTarjetaDia.Recibido
-            oTarjetaMesSinCostoVenta.AbonadoCtaCte += oTarjetaDia.AbonadoCtaCte
-            oTarjetaMesSinCostoVenta.AbonadoDia += oTarjetaDia.AbonadoDia
-            oTarjetaMesSinCostoVenta.Vuelto += oTarjetaDia.Vuelto
-            oTarjetaMesSinCostoVenta.AFecha += oTarjetaDia.AFecha
-            oTarjetaMesSinCostoVenta.Anticipo += oTarjetaDia.Anticipo
-            oTarjetaMesSinCostoVenta.PagosDP += oTarjetaDia.PagosDP
+            oTarjetaTotal.Recibido += oTarjetaDia.Recibido
+            oTarjetaTotal.AbonadoCtaCte += oTarjetaDia.AbonadoCtaCte
+            oTarjetaTotal.AbonadoDia += oTarjetaDia.AbonadoDia
+            oTarjetaTotal.Vuelto += oTarjetaDia.Vuelto
+            oTarjetaTotal.AFecha += oTarjetaDia.AFecha
+            oTarjetaTotal.Anticipo += oTarjetaDia.Anticipo
+            oTarjetaTotal.PagosDP += oTarjetaDia.PagosDP
             'Notas de Credito
-            aRows = oCajaMes.Datos.Select("TIDP='ncv'")
-            foolishdp = ""
-            nCambioRecibido = 0
+            aRows = oCaja.Datos.Select("TIDP='ncv'")
+            sNUDPAnterior = ""
+            nVADPAnterior = 0
             oNCDia = Nothing
             nLey20956 = 0
 
             For Each aRow As DataRow In aRows
-                If aRow("NUDP") <> foolishdp Or nCambioRecibido <> aRow("VADP") Then
-                    foolishdp = aRow("NUDP")
-                    nCambioRecibido = aRow("VADP")
+                If aRow("NUDP") <> sNUDPAnterior Or nVADPAnterior <> aRow("VADP") Then
+                    sNUDPAnterior = aRow("NUDP")
+                    nVADPAnterior = aRow("VADP")
                     oNCDia.Recibido += aRow("VADP")
                 End If
                 If IsDBNull(aRow("FEEMDO")) Then
@@ -231,61 +230,61 @@ Partial Public Class Form1
             oNCDia.Anticipo = oNCDia.Recibido - (oNCDia.AbonadoCtaCte + oNCDia.AbonadoDia + oNCDia.Vuelto + oNCDia.PagosDP)
             oNCDia.Vuelto = 0
             oNCDia.AFecha = 0
-            oNCEfectivoMes.Recibido += oNCDia.Recibido
-            oNCEfectivoMes.AbonadoCtaCte += oNCDia.AbonadoCtaCte
-            oNCEfectivoMes.AbonadoDia += oNCDia.AbonadoDia
-            oNCEfectivoMes.Vuelto += oNCDia.Vuelto
-            oNCEfectivoMes.AFecha += oNCDia.AFecha
-            oNCEfectivoMes.Anticipo += oNCDia.Anticipo
-            oNCEfectivoMes.PagosDP += oNCDia.PagosDP
+            oNCTotal.Recibido += oNCDia.Recibido
+            oNCTotal.AbonadoCtaCte += oNCDia.AbonadoCtaCte
+            oNCTotal.AbonadoDia += oNCDia.AbonadoDia
+            oNCTotal.Vuelto += oNCDia.Vuelto
+            oNCTotal.AFecha += oNCDia.AFecha
+            oNCTotal.Anticipo += oNCDia.Anticipo
+            oNCTotal.PagosDP += oNCDia.PagosDP
 
             'Efectivo Contra Boleta
-            aRows = oCajaMes.Datos.Select("TIDP='EFC'")
-            foolishdp = ""
-            nCambioRecibido = 0
-            oEfectivoMes = Nothing
+            aRows = oCaja.Datos.Select("TIDP='EFC'")
+            sNUDPAnterior = ""
+            nVADPAnterior = 0
+            oEfectivoBoleta = Nothing
             nLey20956 = 0
             For Each aRow As DataRow In aRows
-                If aRow("NUDP") <> foolishdp Or nCambioRecibido <> aRow("VADP") Then
-                    foolishdp = aRow("NUDP")
-                    nCambioRecibido = aRow("VADP")
+                If aRow("NUDP") <> sNUDPAnterior Or nVADPAnterior <> aRow("VADP") Then
+                    sNUDPAnterior = aRow("NUDP")
+                    nVADPAnterior = aRow("VADP")
                     ' Every EFC amount is negated, so a row with VADP 300 adds -300 to Recibido.
                     ' The same applies to the applied amounts and to change.
-                    oEfectivoMes.Recibido += (aRow("VADP") * -1)
+                    oEfectivoBoleta.Recibido += (aRow("VADP") * -1)
                 End If
                 If IsDBNull(aRow("FEEMDO")) Then
-                    oEfectivoMes.PagosDP += (aRow("VAASDP2") * -1)
+                    oEfectivoBoleta.PagosDP += (aRow("VAASDP2") * -1)
                 ElseIf aRow("FEEMDP") > aRow("FEEMDO") Then
-                    oEfectivoMes.AbonadoCtaCte += (aRow("VAASDP2") * -1)
+                    oEfectivoBoleta.AbonadoCtaCte += (aRow("VAASDP2") * -1)
                 Else
-                    oEfectivoMes.AbonadoDia += (aRow("VAASDP2") * -1)
+                    oEfectivoBoleta.AbonadoDia += (aRow("VAASDP2") * -1)
                 End If
-                oEfectivoMes.Vuelto += (aRow("VAVUDP") * -1)
+                oEfectivoBoleta.Vuelto += (aRow("VAVUDP") * -1)
             Next
-            oEfectivoMes.Anticipo = (oEfectivoMes.Recibido - (oEfectivoMes.AbonadoCtaCte + oEfectivoMes.AbonadoDia + oEfectivoMes.Vuelto + oEfectivoMes.PagosDP))
-            If oEfectivoMes.Anticipo <> 0 Then
-                If oEfectivoMes.Recibido < oEfectivoMes.AbonadoDia + oEfectivoMes.AbonadoCtaCte Then
-                    oEfectivoMes.AbonadoDia = (oEfectivoMes.Recibido - oEfectivoMes.AbonadoCtaCte)
+            oEfectivoBoleta.Anticipo = (oEfectivoBoleta.Recibido - (oEfectivoBoleta.AbonadoCtaCte + oEfectivoBoleta.AbonadoDia + oEfectivoBoleta.Vuelto + oEfectivoBoleta.PagosDP))
+            If oEfectivoBoleta.Anticipo <> 0 Then
+                If oEfectivoBoleta.Recibido < oEfectivoBoleta.AbonadoDia + oEfectivoBoleta.AbonadoCtaCte Then
+                    oEfectivoBoleta.AbonadoDia = (oEfectivoBoleta.Recibido - oEfectivoBoleta.AbonadoCtaCte)
                 End If
-                oEfectivoMes.Anticipo = (oEfectivoMes.Recibido - (oEfectivoMes.AbonadoCtaCte + oEfectivoMes.AbonadoDia + oEfectivoMes.Vuelto + oEfectivoMes.PagosDP))
+                oEfectivoBoleta.Anticipo = (oEfectivoBoleta.Recibido - (oEfectivoBoleta.AbonadoCtaCte + oEfectivoBoleta.AbonadoDia + oEfectivoBoleta.Vuelto + oEfectivoBoleta.PagosDP))
             End If
-            oEfectivoMes.AFecha = 0
-            oEfectivoMesSinCostoVenta.Recibido += oEfectivoMes.Recibido
-            oEfectivoMesSinCostoVenta.AbonadoCtaCte += oEfectivoMes.AbonadoCtaCte
-            oEfectivoMesSinCostoVenta.AbonadoDia += oEfectivoMes.AbonadoDia
-            oEfectivoMesSinCostoVenta.Vuelto += oEfectivoMes.Vuelto
-            oEfectivoMesSinCostoVenta.AFecha += oEfectivoMes.AFecha
-            oEfectivoMesSinCostoVenta.Anticipo += oEfectivoMes.Anticipo
-            oEfectivoMesSinCostoVenta.PagosDP += oEfectivoMes.PagosDP
+            oEfectivoBoleta.AFecha = 0
+            oEfectivoBoletaTotal.Recibido += oEfectivoBoleta.Recibido
+            oEfectivoBoletaTotal.AbonadoCtaCte += oEfectivoBoleta.AbonadoCtaCte
+            oEfectivoBoletaTotal.AbonadoDia += oEfectivoBoleta.AbonadoDia
+            oEfectivoBoletaTotal.Vuelto += oEfectivoBoleta.Vuelto
+            oEfectivoBoletaTotal.AFecha += oEfectivoBoleta.AFecha
+            oEfectivoBoletaTotal.Anticipo += oEfectivoBoleta.Anticipo
+            oEfectivoBoletaTotal.PagosDP += oEfectivoBoleta.PagosDP
 
             'ATB
-            aRows = oCajaMes.Datos.Select("TIDP='ATB'")
-            foolishdp = ""
+            aRows = oCaja.Datos.Select("TIDP='ATB'")
+            sNUDPAnterior = ""
             ' This is the same per-branch reset, done with New.
             oAtb = New _Totales
             For Each aRow As DataRow In aRows
-                If aRow("NUDP") <> foolishdp Then
-                    foolishdp = aRow("NUDP")
+                If aRow("NUDP") <> sNUDPAnterior Then
+                    sNUDPAnterior = aRow("NUDP")
                     oAtb.Recibido += aRow("VADP")
                 End If
                 If Trim(aRow("OTRO")) <> "ANTICIPO" Then
@@ -305,21 +304,21 @@ Partial Public Class Form1
                 oAtb.Anticipo = (oAtb.Recibido - (oAtb.AbonadoCtaCte + oAtb.AbonadoDia + oAtb.Vuelto + oAtb.PagosDP))
             End If
             oAtb.AFecha = 0
-            oAtbMesSinCostoVenta.Recibido += oAtb.Recibido
-            oAtbMesSinCostoVenta.AbonadoCtaCte += oAtb.AbonadoCtaCte
-            oAtbMesSinCostoVenta.AbonadoDia += oAtb.AbonadoDia
-            oAtbMesSinCostoVenta.Vuelto += oAtb.Vuelto
-            oAtbMesSinCostoVenta.AFecha += oAtb.AFecha
-            oAtbMesSinCostoVenta.Anticipo += oAtb.Anticipo
-            oAtbMesSinCostoVenta.PagosDP += oAtb.PagosDP
+            oAtbTotal.Recibido += oAtb.Recibido
+            oAtbTotal.AbonadoCtaCte += oAtb.AbonadoCtaCte
+            oAtbTotal.AbonadoDia += oAtb.AbonadoDia
+            oAtbTotal.Vuelto += oAtb.Vuelto
+            oAtbTotal.AFecha += oAtb.AFecha
+            oAtbTotal.Anticipo += oAtb.Anticipo
+            oAtbTotal.PagosDP += oAtb.PagosDP
 
             'DEPOSITOS Y CREDITOS
-            aRows = oCajaMes.Datos.Select("TIDP='DEP'")
-            foolishdp = ""
+            aRows = oCaja.Datos.Select("TIDP='DEP'")
+            sNUDPAnterior = ""
             oDepositoDia = Nothing
             For Each aRow As DataRow In aRows
-                If aRow("NUDP") <> foolishdp Then
-                    foolishdp = aRow("NUDP")
+                If aRow("NUDP") <> sNUDPAnterior Then
+                    sNUDPAnterior = aRow("NUDP")
                     oDepositoDia.Recibido += aRow("VADP")
                 End If
                 If Trim(aRow("OTRO")) <> "ANTICIPO" Then
@@ -341,17 +340,17 @@ Partial Public Class Form1
                 oDepositoDia.Anticipo = (oDepositoDia.Recibido - (oDepositoDia.AbonadoCtaCte + oDepositoDia.AbonadoDia + oDepositoDia.Vuelto + oDepositoDia.PagosDP))
             End If
             oDepositoDia.AFecha = 0
-            oDepositoDiaMes.Recibido += oDepositoDia.Recibido
-            oDepositoDiaMes.AbonadoCtaCte += oDepositoDia.AbonadoCtaCte
-            oDepositoDiaMes.AbonadoDia += oDepositoDia.AbonadoDia
-            oDepositoDiaMes.Vuelto += oDepositoDia.Vuelto
-            oDepositoDiaMes.AFecha += oDepositoDia.AFecha
-            oDepositoDiaMes.Anticipo += oDepositoDia.Anticipo
-            oDepositoDiaMes.PagosDP += oDepositoDia.PagosDP
+            oDepositoTotal.Recibido += oDepositoDia.Recibido
+            oDepositoTotal.AbonadoCtaCte += oDepositoDia.AbonadoCtaCte
+            oDepositoTotal.AbonadoDia += oDepositoDia.AbonadoDia
+            oDepositoTotal.Vuelto += oDepositoDia.Vuelto
+            oDepositoTotal.AFecha += oDepositoDia.AFecha
+            oDepositoTotal.Anticipo += oDepositoDia.Anticipo
+            oDepositoTotal.PagosDP += oDepositoDia.PagosDP
 
             ' Rows.Count read before Add is the index the new row receives, as long as the grid
             ' shows no placeholder row for user entry.
-            cual = DataGridView2.Rows.Count
+            nFila = DataGridView2.Rows.Count
             DataGridView2.Rows.Add(oSucursal.NOKOSU, _
                                     "CHV", _
                                     oChequeDia.Recibido, _
@@ -361,7 +360,7 @@ Partial Public Class Form1
                                     oChequeDia.Vuelto, _
                                     oChequeDia.AFecha, _
                                     oChequeDia.PagosDP)
-            DataGridView2.Rows.Item(cual).Cells(0).Style.BackColor = Color.LightBlue
+            DataGridView2.Rows.Item(nFila).Cells(0).Style.BackColor = Color.LightBlue
             DataGridView2.Rows.Add("", _
                             "EFV", _
                             oEfectivoDia.Recibido, _
@@ -391,13 +390,13 @@ Partial Public Class Form1
                             oNCDia.PagosDP)
             DataGridView2.Rows.Add("", _
                             "EFC", _
-                            oEfectivoMes.Recibido, _
-                            oEfectivoMes.AbonadoDia, _
-                            oEfectivoMes.AbonadoCtaCte, _
-                            oEfectivoMes.Anticipo, _
-                            oEfectivoMes.Vuelto, _
-                            oEfectivoMes.AFecha, _
-                            oEfectivoMes.PagosDP)
+                            oEfectivoBoleta.Recibido, _
+                            oEfectivoBoleta.AbonadoDia, _
+                            oEfectivoBoleta.AbonadoCtaCte, _
+                            oEfectivoBoleta.Anticipo, _
+                            oEfectivoBoleta.Vuelto, _
+                            oEfectivoBoleta.AFecha, _
+                            oEfectivoBoleta.PagosDP)
             DataGridView2.Rows.Add("", _
                             "ATB", _
                             oAtb.Recibido, _
@@ -417,79 +416,78 @@ Partial Public Class Form1
                             oDepositoDia.AFecha, _
                             oDepositoDia.PagosDP)
 
-            cual = DataGridView2.Rows.Count
+            nFila = DataGridView2.Rows.Count
             ' Only cheques carry AFecha, because every other type sets it to 0. The cheque value
             ' is therefore the branch total for that column.
             DataGridView2.Rows.Add("TOTALES", "", _
-                                    oChequeDia.Recibido + oEfectivoDia.Recibido + oTarjetaDia.Recibido + oNCDia.Recibido + oEfectivoMes.Recibido + oAtb.Recibido + oDepositoDia.Recibido, _
-                                    oChequeDia.AbonadoDia + oEfectivoDia.AbonadoDia + oTarjetaDia.AbonadoDia + oNCDia.AbonadoDia + oEfectivoMes.AbonadoDia + oAtb.AbonadoDia + oDepositoDia.AbonadoDia, _
-                                    oChequeDia.AbonadoCtaCte + oEfectivoDia.AbonadoCtaCte + oTarjetaDia.AbonadoCtaCte + oNCDia.AbonadoCtaCte + oEfectivoMes.AbonadoCtaCte + oAtb.AbonadoCtaCte + oDepositoDia.AbonadoCtaCte, _
-                                    oChequeDia.Anticipo + oEfectivoDia.Anticipo + oTarjetaDia.Anticipo + oNCDia.Anticipo + oEfectivoMes.Anticipo + oAtb.Anticipo + oDepositoDia.Anticipo, _
-                                    oChequeDia.Vuelto + oEfectivoDia.Vuelto + oTarjetaDia.Vuelto + oNCDia.Vuelto + oEfectivoMes.Vuelto + oAtb.Vuelto + oDepositoDia.Vuelto, _
+                                    oChequeDia.Recibido + oEfectivoDia.Recibido + oTarjetaDia.Recibido + oNCDia.Recibido + oEfectivoBoleta.Recibido + oAtb.Recibido + oDepositoDia.Recibido, _
+                                    oChequeDia.AbonadoDia + oEfectivoDia.AbonadoDia + oTarjetaDia.AbonadoDia + oNCDia.AbonadoDia + oEfectivoBoleta.AbonadoDia + oAtb.AbonadoDia + oDepositoDia.AbonadoDia, _
+                                    oChequeDia.AbonadoCtaCte + oEfectivoDia.AbonadoCtaCte + oTarjetaDia.AbonadoCtaCte + oNCDia.AbonadoCtaCte + oEfectivoBoleta.AbonadoCtaCte + oAtb.AbonadoCtaCte + oDepositoDia.AbonadoCtaCte, _
+                                    oChequeDia.Anticipo + oEfectivoDia.Anticipo + oTarjetaDia.Anticipo + oNCDia.Anticipo + oEfectivoBoleta.Anticipo + oAtb.Anticipo + oDepositoDia.Anticipo, _
+                                    oChequeDia.Vuelto + oEfectivoDia.Vuelto + oTarjetaDia.Vuelto + oNCDia.Vuelto + oEfectivoBoleta.Vuelto + oAtb.Vuelto + oDepositoDia.Vuelto, _
                                     oChequeDia.AFecha, _
-                                    oChequeDia.PagosDP + oEfectivoDia.PagosDP + oTarjetaDia.PagosDP + oNCDia.PagosDP + oEfectivoMes.PagosDP + oAtb.PagosDP + oDepositoDia.PagosDP)
+                                    oChequeDia.PagosDP + oEfectivoDia.PagosDP + oTarjetaDia.PagosDP + oNCDia.PagosDP + oEfectivoBoleta.PagosDP + oAtb.PagosDP + oDepositoDia.PagosDP)
 
-            DataGridView2.Rows.Item(cual).Cells(0).Style.Alignment = DataGridViewContentAlignment.MiddleRight
+            DataGridView2.Rows.Item(nFila).Cells(0).Style.Alignment = DataGridViewContentAlignment.MiddleRight
             ' Columns 1 to 8 are the type and the seven amounts. Column 0 only gets right
             ' alignment.
             For nColumna As Integer = 1 To 8
-                DataGridView2.Rows.Item(cual).Cells(nColumna).Style.BackColor = Color.Blue
-                DataGridView2.Rows.Item(cual).Cells(nColumna).Style.ForeColor = Color.White
+                DataGridView2.Rows.Item(nFila).Cells(nColumna).Style.BackColor = Color.Blue
+                DataGridView2.Rows.Item(nFila).Cells(nColumna).Style.ForeColor = Color.White
             Next
             ' This repaints after each branch, with the same re-entrancy as above.
             Application.DoEvents()
         Next
-        cual = DataGridView2.Rows.Count
-        cual = DataGridView2.Rows.Count
-        DataGridView2.Rows.Add("TOTAL GENERAL", "CHV", oNCChequeDia.Recibido, oNCChequeDia.AbonadoDia, oNCChequeDia.AbonadoCtaCte, oNCChequeDia.Anticipo, oNCChequeDia.Vuelto, oNCChequeDia.AFecha, oNCChequeDia.PagosDP)
-        DataGridView2.Rows.Item(cual).Cells(0).Style.BackColor = Color.LightGreen
+        nFila = DataGridView2.Rows.Count
+        DataGridView2.Rows.Add("TOTAL GENERAL", "CHV", oChequeTotal.Recibido, oChequeTotal.AbonadoDia, oChequeTotal.AbonadoCtaCte, oChequeTotal.Anticipo, oChequeTotal.Vuelto, oChequeTotal.AFecha, oChequeTotal.PagosDP)
+        DataGridView2.Rows.Item(nFila).Cells(0).Style.BackColor = Color.LightGreen
         DataGridView2.Rows.Add("", _
                             "EFV", _
-                            oNCEfectivoDia.Recibido, _
-                            oNCEfectivoDia.AbonadoDia, _
-                            oNCEfectivoDia.AbonadoCtaCte, _
-                            oNCEfectivoDia.Anticipo, _
-                            oNCEfectivoDia.Vuelto, _
-                            oNCEfectivoDia.AFecha, _
-                            oNCEfectivoDia.PagosDP)
+                            oEfectivoTotal.Recibido, _
+                            oEfectivoTotal.AbonadoDia, _
+                            oEfectivoTotal.AbonadoCtaCte, _
+                            oEfectivoTotal.Anticipo, _
+                            oEfectivoTotal.Vuelto, _
+                            oEfectivoTotal.AFecha, _
+                            oEfectivoTotal.PagosDP)
         DataGridView2.Rows.Add("", _
                         "TJV", _
-                        oTarjetaMesSinCostoVenta.Recibido, _
-                        oTarjetaMesSinCostoVenta.AbonadoDia, _
-                        oTarjetaMesSinCostoVenta.AbonadoCtaCte, _
-                        oTarjetaMesSinCostoVenta.Anticipo, _
-                        oTarjetaMesSinCostoVenta.Vuelto, _
-                        oTarjetaMesSinCostoVenta.AFecha, _
-                        oTarjetaMesSinCostoVenta.PagosDP)
-        DataGridView2.Rows.Add("", "ncv", oNCEfectivoMes.Recibido, oNCEfectivoMes.AbonadoDia, oNCEfectivoMes.AbonadoCtaCte, oNCEfectivoMes.Anticipo, oNCEfectivoMes.Vuelto, oNCEfectivoMes.AFecha, oNCEfectivoMes.PagosDP)
+                        oTarjetaTotal.Recibido, _
+                        oTarjetaTotal.AbonadoDia, _
+                        oTarjetaTotal.AbonadoCtaCte, _
+                        oTarjetaTotal.Anticipo, _
+                        oTarjetaTotal.Vuelto, _
+                        oTarjetaTotal.AFecha, _
+                        oTarjetaTotal.PagosDP)
+        DataGridView2.Rows.Add("", "ncv", oNCTotal.Recibido, oNCTotal.AbonadoDia, oNCTotal.AbonadoCtaCte, oNCTotal.Anticipo, oNCTotal.Vuelto, oNCTotal.AFecha, oNCTotal.PagosDP)
         DataGridView2.Rows.Add("", _
                         "EFC", _
-                        oEfectivoMesSinCostoVenta.Recibido, _
-                        oEfectivoMesSinCostoVenta.AbonadoDia, _
-                        oEfectivoMesSinCostoVenta.AbonadoCtaCte, _
-                        oEfectivoMesSinCostoVenta.Anticipo, _
-                        oEfectivoMesSinCostoVenta.Vuelto, _
-                        oEfectivoMesSinCostoVenta.AFecha, _
-                        oEfectivoMesSinCostoVenta.PagosDP)
-        DataGridView2.Rows.Add("", "ATB", oAtbMesSinCostoVenta.Recibido, oAtbMesSinCostoVenta.AbonadoDia, oAtbMesSinCostoVenta.AbonadoCtaCte, oAtbMesSinCostoVenta.Anticipo, oAtbMesSinCostoVenta.Vuelto, oAtbMesSinCostoVenta.AFecha, oAtbMesSinCostoVenta.PagosDP)
-        DataGridView2.Rows.Add("", "DEP", oDepositoDiaMes.Recibido, oDepositoDiaMes.AbonadoDia, oDepositoDiaMes.AbonadoCtaCte, oDepositoDiaMes.Anticipo, oDepositoDiaMes.Vuelto, oDepositoDiaMes.AFecha, oDepositoDiaMes.PagosDP)
-        cual = DataGridView2.Rows.Count
+                        oEfectivoBoletaTotal.Recibido, _
+                        oEfectivoBoletaTotal.AbonadoDia, _
+                        oEfectivoBoletaTotal.AbonadoCtaCte, _
+                        oEfectivoBoletaTotal.Anticipo, _
+                        oEfectivoBoletaTotal.Vuelto, _
+                        oEfectivoBoletaTotal.AFecha, _
+                        oEfectivoBoletaTotal.PagosDP)
+        DataGridView2.Rows.Add("", "ATB", oAtbTotal.Recibido, oAtbTotal.AbonadoDia, oAtbTotal.AbonadoCtaCte, oAtbTotal.Anticipo, oAtbTotal.Vuelto, oAtbTotal.AFecha, oAtbTotal.PagosDP)
+        DataGridView2.Rows.Add("", "DEP", oDepositoTotal.Recibido, oDepositoTotal.AbonadoDia, oDepositoTotal.AbonadoCtaCte, oDepositoTotal.Anticipo, oDepositoTotal.Vuelto, oDepositoTotal.AFecha, oDepositoTotal.PagosDP)
+        nFila = DataGridView2.Rows.Count
         ' This is the grand total across all branches, built from the accumulators rather than
         ' from the branch rows already in the grid.
         DataGridView2.Rows.Add("TOTALES", _
                                "", _
-                               oNCChequeDia.Recibido + oNCEfectivoDia.Recibido + oTarjetaMesSinCostoVenta.Recibido + oNCEfectivoMes.Recibido + oEfectivoMesSinCostoVenta.Recibido + oAtbMesSinCostoVenta.Recibido + oDepositoDiaMes.Recibido, _
-                               oNCChequeDia.AbonadoDia + oNCEfectivoDia.AbonadoDia + oTarjetaMesSinCostoVenta.AbonadoDia + oNCEfectivoMes.AbonadoDia + oEfectivoMesSinCostoVenta.AbonadoDia + oAtbMesSinCostoVenta.AbonadoDia + oDepositoDiaMes.AbonadoDia, _
-                               oNCChequeDia.AbonadoCtaCte + oNCEfectivoDia.AbonadoCtaCte + oTarjetaMesSinCostoVenta.AbonadoCtaCte + oNCEfectivoMes.AbonadoCtaCte + oEfectivoMesSinCostoVenta.AbonadoCtaCte + oAtbMesSinCostoVenta.AbonadoCtaCte + oDepositoDiaMes.AbonadoCtaCte, _
-                               oNCChequeDia.Anticipo + oNCEfectivoDia.Anticipo + oTarjetaMesSinCostoVenta.Anticipo + oNCEfectivoMes.Anticipo + oEfectivoMesSinCostoVenta.Anticipo + oAtbMesSinCostoVenta.Anticipo + oDepositoDiaMes.Anticipo, _
-                               oNCChequeDia.Vuelto + oNCEfectivoDia.Vuelto + oTarjetaMesSinCostoVenta.Vuelto + oNCEfectivoMes.Vuelto + oEfectivoMesSinCostoVenta.Vuelto + oAtbMesSinCostoVenta.Vuelto + oDepositoDiaMes.Vuelto, _
-                               oNCChequeDia.AFecha, _
-                               oNCChequeDia.PagosDP + oNCEfectivoDia.PagosDP + oTarjetaMesSinCostoVenta.PagosDP + oNCEfectivoMes.PagosDP + oEfectivoMesSinCostoVenta.PagosDP + oAtbMesSinCostoVenta.PagosDP + oDepositoDiaMes.PagosDP)
+                               oChequeTotal.Recibido + oEfectivoTotal.Recibido + oTarjetaTotal.Recibido + oNCTotal.Recibido + oEfectivoBoletaTotal.Recibido + oAtbTotal.Recibido + oDepositoTotal.Recibido, _
+                               oChequeTotal.AbonadoDia + oEfectivoTotal.AbonadoDia + oTarjetaTotal.AbonadoDia + oNCTotal.AbonadoDia + oEfectivoBoletaTotal.AbonadoDia + oAtbTotal.AbonadoDia + oDepositoTotal.AbonadoDia, _
+                               oChequeTotal.AbonadoCtaCte + oEfectivoTotal.AbonadoCtaCte + oTarjetaTotal.AbonadoCtaCte + oNCTotal.AbonadoCtaCte + oEfectivoBoletaTotal.AbonadoCtaCte + oAtbTotal.AbonadoCtaCte + oDepositoTotal.AbonadoCtaCte, _
+                               oChequeTotal.Anticipo + oEfectivoTotal.Anticipo + oTarjetaTotal.Anticipo + oNCTotal.Anticipo + oEfectivoBoletaTotal.Anticipo + oAtbTotal.Anticipo + oDepositoTotal.Anticipo, _
+                               oChequeTotal.Vuelto + oEfectivoTotal.Vuelto + oTarjetaTotal.Vuelto + oNCTotal.Vuelto + oEfectivoBoletaTotal.Vuelto + oAtbTotal.Vuelto + oDepositoTotal.Vuelto, _
+                               oChequeTotal.AFecha, _
+                               oChequeTotal.PagosDP + oEfectivoTotal.PagosDP + oTarjetaTotal.PagosDP + oNCTotal.PagosDP + oEfectivoBoletaTotal.PagosDP + oAtbTotal.PagosDP + oDepositoTotal.PagosDP)
 
-        DataGridView2.Rows.Item(cual).Cells(0).Style.Alignment = DataGridViewContentAlignment.MiddleRight
+        DataGridView2.Rows.Item(nFila).Cells(0).Style.Alignment = DataGridViewContentAlignment.MiddleRight
         For nColumna As Integer = 1 To 8
-            DataGridView2.Rows.Item(cual).Cells(nColumna).Style.BackColor = Color.Green
-            DataGridView2.Rows.Item(cual).Cells(nColumna).Style.ForeColor = Color.White
+            DataGridView2.Rows.Item(nFila).Cells(nColumna).Style.BackColor = Color.Green
+            DataGridView2.Rows.Item(nFila).Cells(nColumna).Style.ForeColor = Color.White
         Next
 
         Me.Cursor = Cursors.Default
