@@ -9,23 +9,21 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub Consultar()
         '-----------------------------------------------------------------------------------------
-        DataGridView2.Visible = False
-        '-----------------------------------------------------------------------------------------
         Dim TablaTABSU As New clsTablaTABSU With {.ConnectionString = sConexion}
         Dim TablaResumen As New clsTablaResumen With {.ConnectionString = sConexion}
         Dim dat As Date = DateTimePicker1.Value
         ' ODBC date escape literal with the month and day padded to two digits, so month 3, day 5
         ' becomes {d 'YYYY-03-05'} and matches FEEMDO by date.
-        Dim Fecha3 As String = "{d '" & dat.Year.ToString() & "-" & Format(dat.Month, "0#") & "-" & Format(dat.Day, "0#") & "'}"
+        Dim Fecha As String = "{d '" & dat.Year.ToString() & "-" & Format(dat.Month, "0#") & "-" & Format(dat.Day, "0#") & "'}"
         '-----------------------------------------------------------------------------------------
-        Dim Cont As Integer, CantFactu As Integer, Tifila As Integer
-        Dim vagrupau() As String
+        Dim CantBoletas As Integer, CantFactu As Integer, Correlativo As Integer
+        Dim Sucursales() As String
         Dim TotFactu As Double, NetoTFactu As Double
         Dim TotaBole As Double, NetoBole As Double
         Dim CanTNC As Integer, CanTND As Integer
         Dim Totalnc As Double, NetoNC As Double
         Dim TotalND As Double, NetoND As Double
-        Dim KOSU As String
+        Dim NombreSucursal As String
         Dim KOSUSql As String
         '-----------------------------------------------------------------------------------------
         DataGridView2.Visible = False
@@ -35,14 +33,14 @@ Partial Public Class Form1
         TablaTABSU.RecargaDatosTabla()
         TablaTABSU.MoveFirst()
         '*-----------------------------------------------------------------------------------------*
-        vagrupau = My.Settings.Sucursales.Split(","c)
-        ' Rows are cleared before the loop so the index arithmetic on Tifila starts from zero.
+        Sucursales = My.Settings.Sucursales.Split(","c)
+        ' Rows are cleared before the loop so the index arithmetic on Correlativo starts from zero.
         DataGridView1.Rows.Clear()
         Application.DoEvents()
         ' Branches appear in the order of the comma-separated setting. Entries are used as split,
         ' without trimming.
-        For Each KOSU In vagrupau
-            TablaTABSU.Buscar(KOSU, "NOKOSU")
+        For Each NombreSucursal In Sucursales
+            TablaTABSU.Buscar(NombreSucursal, "NOKOSU")
             ' Single quotes are doubled because the branch code is placed inside a quoted SQL
             ' literal below.
             KOSUSql = Replace(TablaTABSU.KOSU, "'", "''")
@@ -51,18 +49,18 @@ Partial Public Class Form1
                 ' branch and date, with NUDONODEFI = 0. Credit-note sums are multiplied by -1 so
                 ' they subtract when the subtotals add them. COUNT gives 0 when nothing matches,
                 ' and the debit-note sums fall back to 0 through COALESCE.
-                .EjecutaQry("SELECT FACTURAS=(SELECT COUNT(MAEEDO.TIDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NETOFACTURAS=(SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = '" & KOSUSql & "'), TOTALFACTURAS=(SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = '" & KOSUSql & "'), BOLETAS=(SELECT COUNT(MAEEDO.TIDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='BLV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NETOBOLETAS=(SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='BLV' AND MAEEDO.SUDO = '" & KOSUSql & "'), TOTALBOLETAS=(SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='BLV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NOTASCREDITO=(SELECT COUNT(MAEEDO.TIDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='NCV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NETONOTASCREDITO=(SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='NCV' AND MAEEDO.SUDO = '" & KOSUSql & "')*-1, TOTALNOTASCREDITO=(SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='NCV' AND MAEEDO.SUDO = '" & KOSUSql & "')*-1, NOTASDEBITO=(SELECT COUNT(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='FDV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NETONOTASDEBITO=COALESCE( (SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
-                            " AND MAEEDO.TIDO='FDV' AND MAEEDO.SUDO = '" & KOSUSql & "'),0), TOTALNOTASDEBITO=COALESCE( (SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha3 &
+                .EjecutaQry("SELECT FACTURAS=(SELECT COUNT(MAEEDO.TIDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NETOFACTURAS=(SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = '" & KOSUSql & "'), TOTALFACTURAS=(SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='FCV' AND MAEEDO.SUDO = '" & KOSUSql & "'), BOLETAS=(SELECT COUNT(MAEEDO.TIDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='BLV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NETOBOLETAS=(SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='BLV' AND MAEEDO.SUDO = '" & KOSUSql & "'), TOTALBOLETAS=(SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='BLV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NOTASCREDITO=(SELECT COUNT(MAEEDO.TIDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='NCV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NETONOTASCREDITO=(SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='NCV' AND MAEEDO.SUDO = '" & KOSUSql & "')*-1, TOTALNOTASCREDITO=(SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='NCV' AND MAEEDO.SUDO = '" & KOSUSql & "')*-1, NOTASDEBITO=(SELECT COUNT(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='FDV' AND MAEEDO.SUDO = '" & KOSUSql & "'), NETONOTASDEBITO=COALESCE( (SELECT SUM(MAEEDO.VANEDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
+                            " AND MAEEDO.TIDO='FDV' AND MAEEDO.SUDO = '" & KOSUSql & "'),0), TOTALNOTASDEBITO=COALESCE( (SELECT SUM(MAEEDO.VABRDO) FROM MAEEDO WHERE MAEEDO.NUDONODEFI = 0 AND MAEEDO.FEEMDO = " & Fecha &
                             " AND MAEEDO.TIDO='FDV' AND MAEEDO.SUDO = '" & KOSUSql & "'),0)")
                 .MoveFirst()
                 '-----------------------------------------------------------------------------------------
@@ -70,7 +68,7 @@ Partial Public Class Form1
                 TotFactu += .TOTALFACTURAS
                 NetoTFactu += .NETOFACTURAS
                 '-----------------------------------------------------------------------------------------
-                Cont += .BOLETAS
+                CantBoletas += .BOLETAS
                 TotaBole += .TOTALBOLETAS
                 NetoBole += .NETOBOLETAS
                 '-----------------------------------------------------------------------------------------
@@ -82,8 +80,8 @@ Partial Public Class Form1
                 TotalND += .TOTALNOTASDEBITO
                 NetoND += .NETONOTASDEBITO
                 '-----------------------------------------------------------------------------------------
-                Tifila = DataGridView1.Rows.Count
-                If Tifila < 0 Then Tifila = 0
+                Correlativo = DataGridView1.Rows.Count
+                If Correlativo < 0 Then Correlativo = 0
                 ' The tax column is total minus net. For example, a net of 100,000 and a total of
                 ' 119,000 show a tax of 19,000.
                 DataGridView1.Rows.Add(TablaTABSU.NOKOSU.Trim, "FACTURAS", FormatNumber(.FACTURAS, 0, TriState.True), FormatNumber(.NETOFACTURAS, 0, TriState.True), FormatNumber(.TOTALFACTURAS - .NETOFACTURAS, 0, TriState.True), FormatNumber(.TOTALFACTURAS, 0, TriState.True))
@@ -96,14 +94,10 @@ Partial Public Class Form1
                 ' Credit notes already carry a negative sign, so plain addition nets them against
                 ' the other documents.
                 DataGridView1.Rows.Add("", "SUB TOTAL", FormatNumber(.FACTURAS + .BOLETAS + .NOTASCREDITO + .NOTASDEBITO, 0, TriState.True), FormatNumber(.NETOBOLETAS + .NETOFACTURAS + .NETONOTASDEBITO + .NETONOTASCREDITO, 0, TriState.True), FormatNumber(.TOTALBOLETAS + .TOTALFACTURAS + .TOTALNOTASCREDITO + .TOTALNOTASDEBITO - (.NETOBOLETAS + .NETOFACTURAS + .NETONOTASCREDITO + .NETONOTASDEBITO), 0, TriState.True), FormatNumber(.TOTALBOLETAS + .TOTALFACTURAS + .TOTALNOTASCREDITO + .TOTALNOTASDEBITO, 0, TriState.True))
-                Dim estilo As New DataGridViewCellStyle
-                estilo.Font = New Font("Microsoft Sans Serif", 8.25F, FontStyle.Regular)
-                Dim style As DataGridViewCellStyle = estilo
-                estilo.Font.Dispose()
-                DataGridView1.Rows(Tifila).Cells(0).Style.BackColor = Color.LightBlue
+                DataGridView1.Rows(Correlativo).Cells(0).Style.BackColor = Color.LightBlue
                 For Columna As Integer = 1 To 5
-                    DataGridView1.Rows(Tifila + 4).Cells(Columna).Style.BackColor = Color.Blue
-                    DataGridView1.Rows(Tifila + 4).Cells(Columna).Style.ForeColor = Color.White
+                    DataGridView1.Rows(Correlativo + 4).Cells(Columna).Style.BackColor = Color.Blue
+                    DataGridView1.Rows(Correlativo + 4).Cells(Columna).Style.ForeColor = Color.White
                 Next
             End With
             ' Lets the form repaint between branch queries, because each branch runs its own round
@@ -111,19 +105,19 @@ Partial Public Class Form1
             Application.DoEvents()
         Next
         '*-----------------------------------------------------------------------------------*
-        Tifila = DataGridView1.Rows.Count
+        Correlativo = DataGridView1.Rows.Count
         ' Index of the first totals row, which gets the green label cell below.
         DataGridView1.Rows.Add("TOTAL " & FormatDateTime(DateTimePicker1.Value, DateFormat.ShortDate), "FACTURAS", FormatNumber(CantFactu, 0, TriState.True), FormatNumber(NetoTFactu, 0, TriState.True), FormatNumber(TotFactu - NetoTFactu, 0, TriState.True), FormatNumber(TotFactu, 0, TriState.True))
-        DataGridView1.Rows(Tifila).Cells(0).Style.BackColor = Color.LightGreen
-        DataGridView1.Rows.Add("", "BOLETAS", FormatNumber(Cont, 0, TriState.True), FormatNumber(NetoBole, 0, TriState.True), FormatNumber(TotaBole - NetoBole, 0, TriState.True), FormatNumber(TotaBole, 0, TriState.True))
+        DataGridView1.Rows(Correlativo).Cells(0).Style.BackColor = Color.LightGreen
+        DataGridView1.Rows.Add("", "BOLETAS", FormatNumber(CantBoletas, 0, TriState.True), FormatNumber(NetoBole, 0, TriState.True), FormatNumber(TotaBole - NetoBole, 0, TriState.True), FormatNumber(TotaBole, 0, TriState.True))
         DataGridView1.Rows.Add("", "NOTAS DE CREDITO", FormatNumber(CanTNC, 0, TriState.True), FormatNumber(NetoNC, 0, TriState.True), FormatNumber(Totalnc - NetoNC, 0, TriState.True), FormatNumber(Totalnc, 0, TriState.True))
         DataGridView1.Rows.Add("", "NOTAS DE DEBITO", FormatNumber(CanTND, 0, TriState.True), FormatNumber(NetoND, 0, TriState.True), FormatNumber(TotalND - NetoND, 0, TriState.True), FormatNumber(TotalND, 0, TriState.True))
-        DataGridView1.Rows.Add("", "TOTAL GENERAL", FormatNumber(CantFactu + Cont + CanTNC + CanTND, 0, TriState.True), FormatNumber(NetoBole + NetoTFactu + NetoNC + NetoND, 0, TriState.True), FormatNumber(TotaBole + TotFactu + Totalnc + TotalND - (NetoBole + NetoTFactu + NetoNC + NetoND), 0, TriState.True), FormatNumber(TotaBole + TotFactu + Totalnc + TotalND, 0, TriState.True))
+        DataGridView1.Rows.Add("", "TOTAL GENERAL", FormatNumber(CantFactu + CantBoletas + CanTNC + CanTND, 0, TriState.True), FormatNumber(NetoBole + NetoTFactu + NetoNC + NetoND, 0, TriState.True), FormatNumber(TotaBole + TotFactu + Totalnc + TotalND - (NetoBole + NetoTFactu + NetoNC + NetoND), 0, TriState.True), FormatNumber(TotaBole + TotFactu + Totalnc + TotalND, 0, TriState.True))
         '-----------------------------------------------------------------------------------------
-        Tifila = DataGridView1.Rows.Count - 1
+        Correlativo = DataGridView1.Rows.Count - 1
         For Columna As Integer = 1 To 5
-            DataGridView1.Rows(Tifila).Cells(Columna).Style.BackColor = Color.Green
-            DataGridView1.Rows(Tifila).Cells(Columna).Style.ForeColor = Color.White
+            DataGridView1.Rows(Correlativo).Cells(Columna).Style.BackColor = Color.Green
+            DataGridView1.Rows(Correlativo).Cells(Columna).Style.ForeColor = Color.White
         Next
     End Sub
 
@@ -151,10 +145,10 @@ Partial Public Class Form1
     ''' </summary>
     Function EnteroAHora(ByVal EntHora As Long) As Date
         '-----------------------------------------------------------------------------------------
-        Dim Modifixada As String
+        Dim sHora As String
         '-----------------------------------------------------------------------------------------
-        Modifixada = FormatDateTime(DateTime.FromOADate(EntHora / 86400), DateFormat.LongTime)
-        Return CDate(Modifixada)
+        sHora = FormatDateTime(DateTime.FromOADate(EntHora / 86400), DateFormat.LongTime)
+        Return CDate(sHora)
         '-----------------------------------------------------------------------------------------
     End Function
 
