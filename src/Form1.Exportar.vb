@@ -11,11 +11,11 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        Dim HastaFecha As Date
+        Dim DesdeFecha As Date
         Dim ObjetoXLS As Excel.Application = New Excel.Application
-        ' HastaFecha is the first day of the picked month, built as a year-month-01 string and
+        ' DesdeFecha is the first day of the picked month, built as a year-month-01 string and
         ' parsed by CDate. It is used only as the start date in the monthly title.
-        HastaFecha = CDate(DateTimePicker1.Value.Year.ToString & "-" & DateTimePicker1.Value.Month.ToString & "-01")
+        DesdeFecha = CDate(DateTimePicker1.Value.Year.ToString & "-" & DateTimePicker1.Value.Month.ToString & "-01")
 
         Me.Cursor = Cursors.WaitCursor
         Dim Libro As Excel.Workbook = ObjetoXLS.Workbooks.Add()
@@ -24,7 +24,7 @@ Partial Public Class Form1
         Hoja.Name = "CUADRE DE CAJAS"
 
         If ConsultaMes Then
-            Hoja.Range("A1").Value = "CUADRE DEL MES DESDE EL " & FormatDateTime(HastaFecha, DateFormat.ShortDate) _
+            Hoja.Range("A1").Value = "CUADRE DEL MES DESDE EL " & FormatDateTime(DesdeFecha, DateFormat.ShortDate) _
                                      & " HASTA EL " & FormatDateTime(DateTimePicker1.Value, DateFormat.ShortDate)
         Else
             Hoja.Range("A1").Value = "CUADRE DEL DIA " & FormatDateTime(DateTimePicker1.Value, DateFormat.ShortDate)
