@@ -17,17 +17,13 @@ Public Class LoginForm1
 
         If Me.PasswordTextBox.Text.Length = 5 Then
             sPassword = StringPassword(Me.PasswordTextBox.Text)
-            Dim ooplTABFU As New clsTablaTABFU
-            ooplTABFU.ConnectionString = sConexion
-            TABFU = ooplTABFU
+            TABFU = New clsTablaTABFU With {.ConnectionString = sConexion}
             qResultado = TABFU.EjecutaQry("SELECT * FROM TABFU WHERE PWFU = '" & sPassword & "'")
             If qResultado = 0 Then
                 MsgBox("Clave desconocida por el sistema", MsgBoxStyle.Exclamation)
             Else
                 TABFU.MoveFirst()
-                Dim ooplMAEUS As New clsTablaMAEUS
-                ooplMAEUS.ConnectionString = sConexion
-                MAEUS = ooplMAEUS
+                MAEUS = New clsTablaMAEUS With {.ConnectionString = sConexion}
                 qResultado = MAEUS.EjecutaQry("SELECT * FROM MAEUS WHERE KOUS = '" & TABFU.KOFU.Trim.Replace("'", "''") & "' AND KOOP = 'IV000110'")
                 If qResultado = 0 Then
                     MsgBox("Usted no está autorizado para ver esta información", MsgBoxStyle.Exclamation, "Cierre de Caja")
@@ -42,9 +38,8 @@ Public Class LoginForm1
         End If
     End Sub
 
-    Private Function StringPassword(ByVal sUsuario As String) As String
+    Private Function StringPassword(ByVal sClave As String) As String
 
-        Dim sClave As String = sUsuario
         Dim iValor1 As Integer = Asc(sClave.Chars(0))
         Dim iValor2 As Integer = Asc(sClave.Chars(1))
         Dim iValor3 As Integer = Asc(sClave.Chars(2))
