@@ -640,7 +640,7 @@ Public Class clsTablaQUERYCUADRECAJA
     End Function
 
 
-#Region "Manejo de Errores"
+#Region "Constructor"
 
 
     Sub New()
@@ -701,19 +701,19 @@ Public Class clsTablaQUERYCUADRECAJA
                     "(SELECT SUM(VAASDP) FROM MAEDPCE WHERE FEEMDP = @FINI AND SUREDP=@SUC AND TIDP='ncv') AS NOTASPAGADAS", oCon)
 
         With oDa.SelectCommand.Parameters
-            Dim oParameterfeg As New SqlClient.SqlParameter
-            oParameterfeg.ParameterName = "FINI"
+            Dim oParametroFecha As New SqlClient.SqlParameter
+            oParametroFecha.ParameterName = "FINI"
             ' A Date parameter carries no time part, so FEEMDP is compared against the calendar
             ' day of Fecha only.
-            oParameterfeg.SqlDbType = SqlDbType.Date
-            oParameterfeg.Value = lcl_Fecha
-            .Add(oParameterfeg)
+            oParametroFecha.SqlDbType = SqlDbType.Date
+            oParametroFecha.Value = lcl_Fecha
+            .Add(oParametroFecha)
 
-            Dim oParameter As New SqlClient.SqlParameter
-            oParameter.ParameterName = "SUC"
-            oParameter.SqlDbType = SqlDbType.Char
-            oParameter.Value = lcl_Sucursal
-            .Add(oParameter)
+            Dim oParametroSucursal As New SqlClient.SqlParameter
+            oParametroSucursal.ParameterName = "SUC"
+            oParametroSucursal.SqlDbType = SqlDbType.Char
+            oParametroSucursal.Value = lcl_Sucursal
+            .Add(oParametroSucursal)
         End With
 
         ' 600 seconds.
